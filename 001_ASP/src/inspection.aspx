@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeFile="inspection.aspx.vb" Inherits="inspection"
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="inspection"
     Debug="true" EnableSessionState="True" %>
 
 <%@ Register Assembly="FarPoint.Web.SpreadJ" Namespace="FarPoint.Web.Spread" TagPrefix="FSP" %>
@@ -22,7 +22,7 @@
         <asp:HiddenField ID="hidMessage" runat="server" /><asp:HiddenField ID="hidResetScroll" runat="server" />
         <asp:MultiView ID="mtvInspection" runat="server" ActiveViewIndex="0">
             <asp:View ID="vewMain" runat="server">
-                <h1 class="cssTitle"><%= Me.Header.Title%></h1>
+                <h1 class="cssTitle"><%= Header.Title%></h1>
                 <p id="prgAreaDataCount">閲覧対象：<asp:Literal ID="ltrAreaDataCount" runat="server"></asp:Literal>件</p>
                 <div id="divButtonArea">
                     <div id="divToolBase">
@@ -105,7 +105,7 @@
                 </asp:Panel>
             </asp:View>
             <asp:View ID="vewSelectTown" runat="server">
-                <h1 class="cssTitle"><%=Me.Header.Title%></h1>
+                <h1 class="cssTitle"><%=Header.Title%></h1>
                 <FSP:FpSpread ID="sprSelectTown" runat="server" BorderColor="Black" BorderStyle="Solid" BorderWidth="1px"
                     DesignString='&lt;?xml version="1.0" encoding="utf-8"?&gt;&lt;Spread /&gt;'
                     ActiveSheetViewIndex="0" HierarchicalView="false" TabIndex="1" Style="cursor: hand">
@@ -133,7 +133,7 @@
                         ID="btnSelectCancelTown" runat="server" Text="戻る" CssClass="cssButtonSelect" TabIndex="6" AccessKey="B" /></div>
             </asp:View>
             <asp:View ID="vewSelectWard" runat="server">
-                <h1 class="cssTitle"><%=Me.Header.Title%></h1>
+                <h1 class="cssTitle"><%=Header.Title%></h1>
                 <FSP:FpSpread ID="sprSelectWard" runat="server" TabIndex="1" HierarchicalView="false" ActiveSheetViewIndex="0"
                     DesignString='&lt;?xml version="1.0" encoding="utf-8"?&gt;&lt;Spread /&gt;'
                     BorderWidth="1px" BorderStyle="Solid" BorderColor="Black" Style="cursor: hand">

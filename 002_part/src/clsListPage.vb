@@ -1,7 +1,6 @@
 Imports System.Globalization
 Imports System.IO
 Imports System.Text
-Imports System.Web
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports FarPoint.Web.Spread
