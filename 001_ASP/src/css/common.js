@@ -129,12 +129,11 @@ function fncListRows(objList) {
     return arrRows;
 }
 
-// サーバーの応答 "c;<リストID>;<行>;<列>;" の位置へスクロール
+// サーバーの応答 "c;<リストID>;<行>;<列>;" の位置へスクロール（値は残し、休止から戻る時も使う）
 function fncListScrollLoad() {
     var objHid = fncGet('hidResetScroll');
     if (!objHid) return;
     var strDatas = objHid.value.split(';');
-    objHid.value = '';
     var objList = strDatas.length == 5 && strDatas[0] == 'c' ? fncGet(strDatas[1]) : null;
     var objBox = objList ? fncListScroller(objList) : null;
     var arrRows = objBox ? fncListRows(objList) : [];
