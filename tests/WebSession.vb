@@ -106,7 +106,7 @@ Public Class WebSession
         objRequest.AllowAutoRedirect = True
         objRequest.Timeout = 120000
         If objForm IsNot Nothing Then
-            Dim strBody As String = String.Join("&", objForm.Select(Function(p) Uri.EscapeDataString(p.Key) & "=" & Uri.EscapeDataString(If(p.Value, ""))))
+            Dim strBody As String = String.Join("&", objForm.Select(Function(p) WebUtility.UrlEncode(p.Key) & "=" & WebUtility.UrlEncode(If(p.Value, ""))))
             Dim bytBody As Byte() = System.Text.Encoding.UTF8.GetBytes(strBody)
             objRequest.Method = "POST"
             objRequest.ContentType = "application/x-www-form-urlencoded"

@@ -187,16 +187,6 @@ Namespace ASP
             End If
             Dim intWay As Integer = CInt(strLogin(2))
 
-            '確認書類（どれかのチェックか、その他の記入）
-            Dim blnIdentify As Boolean = (Me.ddlIdentify.Items.Count = 0 OrElse Me.txtIdentifyOther.Text.Trim.Length > 0)
-            For Each chkIdentify As CheckBox In Me.pnlIdentify.Controls
-                blnIdentify = blnIdentify OrElse chkIdentify.Checked
-            Next
-            If Not blnIdentify Then
-                Me.hidMessage.Value = "確認書類を選択してください。"
-                Exit Sub
-            End If
-
             'ログイン情報
             Me.LoginClear()
             mUserID = strLogin(0)

@@ -170,15 +170,26 @@ function fncRowMove(strListId, intStep, intBlock) {
             break;
         }
     }
-    var objRow = arrRows[Math.max(0, Math.min(intNow + intStep, intBlocks - 1)) * intBlock];
-    window.fpsSelect(strListId, parseInt(objRow.getAttribute('data-row'), 10), intCol, intBlock, intColCount);
-    // 見えていなければ見える所へ
-    var objRect = objRow.getBoundingClientRect();
-    var objBoxRect = objList.getBoundingClientRect();
-    if (objRect.top < Math.max(objBoxRect.top, 0) || objRect.bottom > Math.min(objBoxRect.bottom, window.innerHeight)) {
-        objRow.scrollIntoView(intStep < 0);
-    }
+    var intFirst = Math.max(0, Math.min(intNow + intStep, intBlocks - 1)) * intBlock;
+    window.fpsSelect(strListId, parseInt(arrRows[intFirst].getAttribute('data-row'), 10), intCol, intBlock, intColCount);
+    fncShowRows(objList, arrRows[intFirst], arrRows[intFirst + intBlock - 1]);
     return false;
+}
+
+// 選択した行を見える所へ（リストの枠の中、見出しの下。枠が伸びるときはページ）
+function fncShowRows(objList, objFirst, objLast) {
+    var objBox = fncListScroller(objList) || objList;
+    var objHead = objList.getElementsByTagName('thead');
+    var intTop = objBox.getBoundingClientRect().top + (objHead.length > 0 ? objHead[0].offsetHeight : 0);
+    var intUp = objFirst.getBoundingClientRect().top - intTop;
+    var intDown = objLast.getBoundingClientRect().bottom - (objBox.getBoundingClientRect().top + objBox.clientHeight);
+    if (intUp < 0) {
+        objBox.scrollTop += intUp;
+    } else if (intDown > 0) {
+        objBox.scrollTop += intDown;
+    }
+    if (objFirst.getBoundingClientRect().top < 0) objFirst.scrollIntoView(true);
+    if (objLast.getBoundingClientRect().bottom > window.innerHeight) objLast.scrollIntoView(false);
 }
 
 // ↑↓ボタンの設定（送信しない）
@@ -295,8 +306,8 @@ function fncKeyDateUnit() {
 function fncKeyDate(objKey) {
     var objBox = fncGet(gstrDatePart);
     var strNum = objBox.value.replace(/[^0-9]/g, '');
-    if (strNum.length >= 2) return;
-    strNum += objKey.value;
+    // 2桁入っている欄は入れ直し
+    strNum = (strNum.length >= 2 ? '' : strNum) + objKey.value;
     objBox.value = strNum + fncKeyDateUnit();
     // 2桁入ったら次の欄へ
     if (strNum.length == 2 && gstrDatePart != 'txtInputDateD') {
