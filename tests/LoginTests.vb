@@ -3,22 +3,6 @@
 ''' </summary>
 Public Class LoginTests
 
-    Private Shared Function Fields(ParamArray strPairs() As String) As Dictionary(Of String, String)
-        Dim objFields As New Dictionary(Of String, String)
-        For intIndex As Integer = 0 To strPairs.Length - 1 Step 2
-            objFields(strPairs(intIndex)) = strPairs(intIndex + 1)
-        Next
-        Return objFields
-    End Function
-
-    ''' <summary>開始画面でユーザーIDと閲覧番号を入れて確認を押す</summary>
-    Private Shared Function Identify(strUser As String, strNumber As String) As WebSession
-        Dim objWeb As New WebSession
-        objWeb.GetPage("login.aspx")
-        objWeb.Post("btnIdentify", Fields("txtUserID", strUser, "txtInspectNumber", strNumber))
-        Return objWeb
-    End Function
-
     <Fact>
     Public Sub L1_SignInOpensThePageOfTheWay()
         For Each strCase As String() In {
@@ -27,7 +11,7 @@ Public Class LoginTests
                 New String() {"user4", "20261201003", "抽出一覧", "sampling.aspx"}}
             Dim objWeb As WebSession = Identify(strCase(0), strCase(1))
             Assert.Contains("<th>閲覧方法</th><td>" & strCase(2) & "</td>", objWeb.Html)
-            objWeb.Post("btnLogin", Fields("chkIdentify01", "on"))
+            objWeb.Press("btnLogin", "chkIdentify01", "on")
             Assert.EndsWith("/" & strCase(3), objWeb.Url)
         Next
     End Sub
@@ -53,19 +37,19 @@ Public Class LoginTests
     Public Sub L2_SearchNumberListsPagesAndPutsThePickedNumber()
         Dim objWeb As New WebSession
         objWeb.GetPage("login.aspx")
-        objWeb.Post("btnSearchNumber", Fields("txtUserID", "user1"))
-        objWeb.Post("btnSearchDate", Fields("txtYear1", "8", "txtMonth1", "11", "txtDay1", "1", "txtYear2", "8", "txtMonth2", "12", "txtDay2", "31"))
+        objWeb.Press("btnSearchNumber", "txtUserID", "user1")
+        objWeb.Press("btnSearchDate", "txtYear1", "8", "txtMonth1", "11", "txtDay1", "1", "txtYear2", "8", "txtMonth2", "12", "txtDay2", "31")
         ' 31 行：20 行と 11 行
         Assert.Equal(20, Regex.Matches(objWeb.Html, ">令和8年1[12]月\d+日<").Count)
         objWeb.Post("btnListPageNext")
         Assert.Equal(11, Regex.Matches(objWeb.Html, ">令和8年1[12]月\d+日<").Count)
-        objWeb.Post("btnInputSelect", Fields("sprList", "3,-1,1,-1"))
+        objWeb.Press("btnInputSelect", "sprList", "3,-1,1,-1")
         Assert.True(objWeb.Has("tblStart"))
         Assert.Equal("20261124001", objWeb.InputValue("txtInspectNumber"))
 
         ' クリアは範囲を空に、戻るは開始画面へ
         objWeb.Post("btnSearchNumber")
-        objWeb.Post("btnClearDate", Fields("txtYear1", "8", "txtMonth1", "11"))
+        objWeb.Press("btnClearDate", "txtYear1", "8", "txtMonth1", "11")
         Assert.Equal("", objWeb.InputValue("txtYear1"))
         Assert.Equal("", objWeb.InputValue("txtMonth1"))
         objWeb.Post("btnInputCancel")
@@ -84,7 +68,7 @@ Public Class LoginTests
         Assert.Contains("<th>閲覧者の住所</th><td>港町6番6号</td>", objWeb.Html)
         Assert.Matches("<input id=""chkIdentify03""[^>]*checked", objWeb.Html)
 
-        objWeb.Post("btnLogin", Fields("ddlEntryDay", "1"))
+        objWeb.Press("btnLogin", "ddlEntryDay", "1")
         Assert.EndsWith("/personal.aspx", objWeb.Url)
         Assert.Equal("令和6年3月1日", objWeb.InputValue("txtEntryDate"))
 

@@ -24,22 +24,22 @@ Public Class PersonalTests
         EnterBDay(objWeb, "昭和", "55年", "4月", "1日")
         Assert.Equal("昭和55年4月1日", objWeb.InputValue("txtBDay"))
 
-        Press(objWeb, "btnSelectTown")
-        Press(objWeb, "btnSelectDecisionTown", "sprSelectTown", "0,0,1,1")
+        objWeb.Press("btnSelectTown")
+        objWeb.Press("btnSelectDecisionTown", "sprSelectTown", "0,0,1,1")
         Assert.Equal("001001", objWeb.InputValue("txtTownCode"))
         Assert.Equal("中央一丁目", objWeb.InputValue("txtTownName"))
-        Press(objWeb, "btnSelectWard")
-        Press(objWeb, "btnSelectDecisionWard", "sprSelectWard", "0,0,1,1")
+        objWeb.Press("btnSelectWard")
+        objWeb.Press("btnSelectDecisionWard", "sprSelectWard", "0,0,1,1")
         Assert.Equal("01", objWeb.InputValue("txtWardCode"))
 
-        Press(objWeb, "btnBook")
+        objWeb.Press("btnBook")
         Assert.Equal("1簿冊まで", objWeb.Text("lblInputNumArea"))
-        Press(objWeb, "btnEndInputNum", "txtInputNum", "1")
-        Press(objWeb, "btnPage")
+        objWeb.Press("btnEndInputNum", "txtInputNum", "1")
+        objWeb.Press("btnPage")
         Assert.Equal("1～2頁まで", objWeb.Text("lblInputNumArea"))
-        Press(objWeb, "btnEndInputNum", "txtInputNum", "1")
-        Press(objWeb, "btnLine")
-        Press(objWeb, "btnEndInputNum", "txtInputNum", "1")
+        objWeb.Press("btnEndInputNum", "txtInputNum", "1")
+        objWeb.Press("btnLine")
+        objWeb.Press("btnEndInputNum", "txtInputNum", "1")
         Assert.Equal({"1", "1", "1"}, {objWeb.InputValue("txtBookNum"), objWeb.InputValue("txtPageNum"), objWeb.InputValue("txtLineNum")})
         ' パネルを閉じても入力済みの条件は残る
         Assert.Equal("ﾔﾏﾀﾞ", objWeb.InputValue("txtName"))
@@ -49,7 +49,7 @@ Public Class PersonalTests
     <Fact>
     Public Sub P3_SearchShowsListCountAndMarks()
         Dim objWeb As WebSession = SignIn()
-        Press(objWeb, "btnSearch", "txtWardCode", "02")
+        objWeb.Press("btnSearch", "txtWardCode", "02")
         Assert.Contains(cTitleList, objWeb.Html)
         Assert.Equal("10人", objWeb.Text("lblCount"))
         Assert.Contains("ｽｽﾞｷ ﾐｻｷ", ListNames(objWeb))
@@ -61,42 +61,42 @@ Public Class PersonalTests
     Public Sub P4_DetailsWithChangesAndHistory()
         Dim objWeb As WebSession = SignIn()
         EnterName(objWeb, "ﾏｴﾀﾞ")
-        Press(objWeb, "btnSearch")
-        Press(objWeb, "btnDetails", "sprList", "2,-1,1,-1")
+        objWeb.Press("btnSearch")
+        objWeb.Press("btnDetails", "sprList", "2,-1,1,-1")
         Assert.Equal("ﾏｴﾀﾞ ｵｻﾑ", objWeb.InputValue("txtDetails09"))
         Assert.Equal("緑ヶ丘一丁目2番10号", objWeb.InputValue("txtDetails16a"))
         Assert.Contains("転居", objWeb.Text("txtDetails17"))
 
-        Press(objWeb, "btnHistory")
+        objWeb.Press("btnHistory")
         Dim strHistory As String = objWeb.Html.Substring(objWeb.Html.IndexOf("id=""sprHistory"""))
         Dim strCells As String = String.Join(",", Regex.Matches(strHistory, "<td[^>]*data-row=""\d+""[^>]*>([^<]*)</td>").Cast(Of Match).Select(Function(m) m.Groups(1).Value))
         Assert.Equal("令和6年9月2日,03,02,002,001,令和6年3月1日,01,02,001,005", strCells)
-        Press(objWeb, "btnEndHistory")
-        Press(objWeb, "btnEndDetails")
+        objWeb.Press("btnEndHistory")
+        objWeb.Press("btnEndDetails")
         Assert.Contains(cTitleList, objWeb.Html)
     End Sub
 
     <Fact>
     Public Sub P5_PagingPauseConditionsAndEnd()
         Dim objWeb As WebSession = SignIn()
-        Press(objWeb, "btnSearch", "txtWardCode", "01")
+        objWeb.Press("btnSearch", "txtWardCode", "01")
         Assert.Equal("53人", objWeb.Text("lblCount"))
         Dim strFirst As String = ListNames(objWeb)(0)
-        Press(objWeb, "btnListPageNext")
+        objWeb.Press("btnListPageNext")
         Assert.NotEqual(strFirst, ListNames(objWeb)(0))
-        Press(objWeb, "btnListPagePrev")
+        objWeb.Press("btnListPagePrev")
         Assert.Equal(strFirst, ListNames(objWeb)(0))
 
-        Press(objWeb, "btnPause")
+        objWeb.Press("btnPause")
         Assert.True(objWeb.Has("btnEndPause") AndAlso Not objWeb.Has("sprList"))
-        Press(objWeb, "btnEndPause")
+        objWeb.Press("btnEndPause")
         Assert.Equal(strFirst, ListNames(objWeb)(0))
 
-        Press(objWeb, "btnInputSearch")
+        objWeb.Press("btnInputSearch")
         Assert.Contains(cTitleSearch, objWeb.Html)
         Assert.Equal("01", objWeb.InputValue("txtWardCode"))
 
-        Press(objWeb, "btnEnd")
+        objWeb.Press("btnEnd")
         Assert.EndsWith("/login.aspx", objWeb.Url)
         objWeb.GetPage("personal.aspx")
         Assert.EndsWith("/login.aspx", objWeb.Url)
@@ -115,15 +115,15 @@ Public Class PersonalTests
     <Fact>
     Public Sub SearchWithoutConditionGivesMessage()
         Dim objWeb As WebSession = SignIn()
-        Press(objWeb, "btnSearch")
+        objWeb.Press("btnSearch")
         Assert.Equal("検索条件を入力してください。", objWeb.InputValue("hidMessage"))
         Assert.Contains(cTitleSearch, objWeb.Html)
         ' 全名簿では町丁目は条件にならない
-        Press(objWeb, "btnSearch", "txtTownCode", "001002", "chkAllEntry", "on")
+        objWeb.Press("btnSearch", "txtTownCode", "001002", "chkAllEntry", "on")
         Assert.Equal("検索条件を入力してください。", objWeb.InputValue("hidMessage"))
         ' 詳細は行を選んでから
-        Press(objWeb, "btnSearch", "txtWardCode", "03")
-        Press(objWeb, "btnDetails")
+        objWeb.Press("btnSearch", "txtWardCode", "03")
+        objWeb.Press("btnDetails")
         Assert.Equal("表の選択を確認してください。", objWeb.InputValue("hidMessage"))
     End Sub
 
@@ -131,17 +131,17 @@ Public Class PersonalTests
     Public Sub NameSearchIsPrefixAndSeionIgnoresMarks()
         Dim objWeb As WebSession = SignIn()
         EnterName(objWeb, "ヤマダ")
-        Press(objWeb, "btnSearch")
+        objWeb.Press("btnSearch")
         Assert.Equal({"ﾔﾏﾀﾞ ﾀﾛｳ", "ﾔﾏﾀﾞ ﾊﾅｺ", "ﾔﾏﾀﾞ ｲﾁﾛｳ"}, ListNames(objWeb))
         ' 清音：濁点・小書きを無視（ﾔﾏﾀ ｼﾞﾛｳ も当たる）
-        Press(objWeb, "btnInputSearch")
-        Press(objWeb, "btnSearch", "chkSeion", "on")
+        objWeb.Press("btnInputSearch")
+        objWeb.Press("btnSearch", "chkSeion", "on")
         Assert.Equal("4人", objWeb.Text("lblCount"))
         Assert.Contains("ﾔﾏﾀ ｼﾞﾛｳ", ListNames(objWeb))
         ' 空白を含めば空白ごと前方一致
-        Press(objWeb, "btnInputSearch")
+        objWeb.Press("btnInputSearch")
         EnterName(objWeb, "ﾔﾏﾀﾞ ﾊ")
-        Press(objWeb, "btnSearch")
+        objWeb.Press("btnSearch")
         Assert.Equal({"ﾔﾏﾀﾞ ﾊﾅｺ"}, ListNames(objWeb))
     End Sub
 
@@ -149,15 +149,15 @@ Public Class PersonalTests
     Public Sub BirthDateMatchesDayMonthOrYear()
         Dim objWeb As WebSession = SignIn()
         EnterBDay(objWeb, "昭和", "55年", "", "")
-        Press(objWeb, "btnSearch")
+        objWeb.Press("btnSearch")
         Assert.Equal("4人", objWeb.Text("lblCount"))
-        Press(objWeb, "btnInputSearch")
+        objWeb.Press("btnInputSearch")
         EnterBDay(objWeb, "昭和", "55年", "1月", "")
-        Press(objWeb, "btnSearch")
+        objWeb.Press("btnSearch")
         Assert.Equal({"ｴﾝﾄﾞｳ ﾘｮｳ"}, ListNames(objWeb))
-        Press(objWeb, "btnInputSearch")
+        objWeb.Press("btnInputSearch")
         EnterBDay(objWeb, "平成", "2年", "3月", "12日")
-        Press(objWeb, "btnSearch")
+        objWeb.Press("btnSearch")
         Assert.Equal({"ｽｽﾞｷ ﾐｻｷ"}, ListNames(objWeb))
     End Sub
 
@@ -165,30 +165,30 @@ Public Class PersonalTests
     Public Sub AllRegistersAndForcedDisplay()
         Dim objWeb As WebSession = SignIn()
         ' 転出者は設定で非表示、強制表示で出る
-        Press(objWeb, "btnSearch", "txtWardCode", "03")
+        objWeb.Press("btnSearch", "txtWardCode", "03")
         Assert.Equal("6人", objWeb.Text("lblCount"))
-        Press(objWeb, "btnInputSearch")
-        Press(objWeb, "btnSearch", "chkAllShow", "on")
+        objWeb.Press("btnInputSearch")
+        objWeb.Press("btnSearch", "chkAllShow", "on")
         Assert.Equal("9人", objWeb.Text("lblCount"))
         ' 台帳 1 にだけいる人（木村 正）は全名簿で
-        Press(objWeb, "btnInputSearch")
+        objWeb.Press("btnInputSearch")
         EnterName(objWeb, "ｷﾑﾗ")
-        Press(objWeb, "btnSearch", "txtWardCode", "")
+        objWeb.Press("btnSearch", "txtWardCode", "")
         Assert.Equal("表示する情報がありません。", objWeb.InputValue("hidMessage"))
-        Press(objWeb, "btnInputSearch")
-        Press(objWeb, "btnSearch", "chkAllEntry", "on")
+        objWeb.Press("btnInputSearch")
+        objWeb.Press("btnSearch", "chkAllEntry", "on")
         Assert.Equal({"ｷﾑﾗ ﾀﾀﾞｼ"}, ListNames(objWeb))
-        Press(objWeb, "btnDetails", "sprList", "2,-1,1,-1")
+        objWeb.Press("btnDetails", "sprList", "2,-1,1,-1")
         Assert.Equal("令和6年3月1日", objWeb.InputValue("txtDetails00"))
     End Sub
 
     <Fact>
     Public Sub NumberPanelAsksForTheLevelAbove()
         Dim objWeb As WebSession = SignIn()
-        Press(objWeb, "btnBook")
+        objWeb.Press("btnBook")
         Assert.Equal("投票区に0以上の値を入力してください。", objWeb.Text("lblInputNumArea"))
-        Press(objWeb, "btnEndInputNum")
-        Press(objWeb, "btnPage", "txtWardCode", "01")
+        objWeb.Press("btnEndInputNum")
+        objWeb.Press("btnPage", "txtWardCode", "01")
         Assert.Equal("簿冊に0以上の値を入力してください。", objWeb.Text("lblInputNumArea"))
     End Sub
 
@@ -196,33 +196,19 @@ Public Class PersonalTests
 
     ''' <summary>閲覧方法 2 の申出でサインインし、特定個人の画面を開く</summary>
     Private Shared Function SignIn() As WebSession
-        Dim objWeb As New WebSession
-        objWeb.GetPage("login.aspx")
-        objWeb.Post("btnIdentify", New Dictionary(Of String, String) From {{"txtUserID", "user2"}, {"txtInspectNumber", "20261201002"}})
-        Dim strPaper As String = Regex.Match(objWeb.Html, "name=""(chkIdentify[^""]*)""").Groups(1).Value
-        objWeb.Post("btnLogin", New Dictionary(Of String, String) From {{strPaper, "on"}})
+        Dim objWeb As WebSession = WebSession.SignIn("user2", "20261201002")
         Assert.EndsWith("/personal.aspx", objWeb.Url)
         Return objWeb
     End Function
 
-    ''' <summary>ボタンを押す（strFields は name, 値 の順の組）。表示済みのメッセージは空にして送る。</summary>
-    Private Shared Sub Press(objWeb As WebSession, strButton As String, ParamArray strFields() As String)
-        Dim objFields As New Dictionary(Of String, String) From {{"hidMessage", ""}}
-        For intIndex As Integer = 0 To strFields.Length - 2 Step 2
-            objFields(strFields(intIndex)) = strFields(intIndex + 1)
-        Next
-        objWeb.Post(strButton, objFields)
-        Assert.DoesNotContain("lblDBErrorMsg", objWeb.Html)
-    End Sub
-
     Private Shared Sub EnterName(objWeb As WebSession, strName As String)
-        Press(objWeb, "btnInputName")
-        Press(objWeb, "btnEndInputText", "txtInputText", strName)
+        objWeb.Press("btnInputName")
+        objWeb.Press("btnEndInputText", "txtInputText", strName)
     End Sub
 
     Private Shared Sub EnterBDay(objWeb As WebSession, strEra As String, strYear As String, strMonth As String, strDay As String)
-        Press(objWeb, "btnInputBDay")
-        Press(objWeb, "btnEndInputDate", "txtInputDateG", strEra, "txtInputDateY", strYear, "txtInputDateM", strMonth, "txtInputDateD", strDay)
+        objWeb.Press("btnInputBDay")
+        objWeb.Press("btnEndInputDate", "txtInputDateG", strEra, "txtInputDateY", strYear, "txtInputDateM", strMonth, "txtInputDateD", strDay)
     End Sub
 
     ''' <summary>一覧のカナ氏名（半角カナで始まるセル）</summary>

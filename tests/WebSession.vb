@@ -17,6 +17,35 @@ Public Class WebSession
     Public Url As String = ""
     Public Headers As WebHeaderCollection = Nothing
 
+    ''' <summary>送る値（name, 値 の組）。表示済みのメッセージはページのスクリプトと同じく空にして送る。</summary>
+    Public Shared Function Fields(ParamArray strPairs() As String) As Dictionary(Of String, String)
+        Dim objFields As New Dictionary(Of String, String) From {{"hidMessage", ""}}
+        For intIndex As Integer = 0 To strPairs.Length - 2 Step 2
+            objFields(strPairs(intIndex)) = strPairs(intIndex + 1)
+        Next
+        Return objFields
+    End Function
+
+    ''' <summary>ボタンを押す（strFields は name, 値 の組）</summary>
+    Public Function Press(strButton As String, ParamArray strFields() As String) As String
+        Return Post(strButton, Fields(strFields))
+    End Function
+
+    ''' <summary>ログイン画面でユーザーIDと閲覧番号を入れて確認を押す</summary>
+    Public Shared Function Identify(strUser As String, strNumber As String) As WebSession
+        Dim objWeb As New WebSession
+        objWeb.GetPage("login.aspx")
+        objWeb.Post("btnIdentify", Fields("txtUserID", strUser, "txtInspectNumber", strNumber))
+        Return objWeb
+    End Function
+
+    ''' <summary>確認のあと確認書類にチェックしてログインする（strFields はほかに送る値）</summary>
+    Public Shared Function SignIn(strUser As String, strNumber As String, ParamArray strFields() As String) As WebSession
+        Dim objWeb As WebSession = Identify(strUser, strNumber)
+        objWeb.Post("btnLogin", Fields({"chkIdentify01", "on"}.Concat(strFields).ToArray()))
+        Return objWeb
+    End Function
+
     Public Function GetPage(strPath As String) As String
         Return Send(SiteUrl & strPath, Nothing)
     End Function

@@ -2541,7 +2541,7 @@ Public Class clsListPage
             ' the loop gives 15 and then 5.
             If (dltData.Rows.Count < intCount(1)) Then
                 '開始位置が件数を超えている場合、件数内に収める
-                While intCount(1) >= dltData.Rows.Count()
+                While intCount(1) > dltData.Rows.Count()
                     ' intCount is passed ByVal, but an array's elements are still shared with the
                     ' caller. These changes, and the ones below, are seen by the caller's
                     ' intSampling.
@@ -2632,6 +2632,8 @@ Public Class clsListPage
                 If bolGetCard Then
                     bolContinues(numNowGetIndex) = True                  '処理済を設定
                     bolGetDataCount -= 1                                 '対象数減少
+                    '空行はその位置で1件とする（次の表示データは次の歩進で）
+                    If intFlags(numNowGetIndex) = FLAG_VIEW_EMPTY Then Continue Do
                 End If
 
             End If
