@@ -250,13 +250,14 @@ Public Class clsBasePage
         End Try
     End Sub
     ''' <summary>
-    ''' Fills a table from strSql. A closed connection is opened for the query and closed again.
-    ''' Returns the table with pErrMsg = "", or Nothing with the error text in pErrMsg.
+    ''' Fills a table from strSql with the values prmValues. A closed connection is opened for the
+    ''' query and closed again. Returns the table with pErrMsg = "", or Nothing with the error text.
     ''' </summary>
-    Public Function GetTable(ByVal strSql As String, ByRef sqlConnection As SqlConnection, ByRef pErrMsg As String) As DataTable
+    Public Function GetTable(ByVal strSql As String, ByRef sqlConnection As SqlConnection, ByRef pErrMsg As String, ByVal ParamArray prmValues() As SqlParameter) As DataTable
         Dim tblResult As New DataTable
         Try
             Using sqlAdapter As New SqlDataAdapter(strSql, sqlConnection)
+                sqlAdapter.SelectCommand.Parameters.AddRange(prmValues)
                 sqlAdapter.Fill(tblResult)
             End Using
             pErrMsg = String.Empty

@@ -442,15 +442,13 @@ Namespace FarPoint.Web.Spread
         Inherits StyledItem
     End Class
 
-    ''' <summary>Rows of the data area or of the column header. Growing keeps the rows there are.</summary>
+    ''' <summary>Rows or columns of the data area or of a header. Growing keeps the items there are.</summary>
     <Serializable()>
-    Public Class RowCollection
-        Private ReadOnly mItems As New List(Of Row)
+    Public MustInherit Class AxisCollection(Of T)
+        Private ReadOnly mItems As New List(Of T)
         Friend DefaultSize As Integer
 
-        Friend Sub New(ByVal intDefaultSize As Integer)
-            DefaultSize = intDefaultSize
-        End Sub
+        Protected MustOverride Function NewItem() As T
 
         Public ReadOnly Property Count As Integer
             Get
@@ -458,10 +456,10 @@ Namespace FarPoint.Web.Spread
             End Get
         End Property
 
-        ''' <summary>A row outside the sheet comes back as a new row that belongs to nothing.</summary>
-        Default Public ReadOnly Property Item(ByVal intIndex As Integer) As Row
+        ''' <summary>An item outside the sheet comes back as a new item that belongs to nothing.</summary>
+        Default Public ReadOnly Property Item(ByVal intIndex As Integer) As T
             Get
-                If intIndex < 0 OrElse intIndex >= mItems.Count Then Return New Row(Me)
+                If intIndex < 0 OrElse intIndex >= mItems.Count Then Return NewItem()
                 Return mItems(intIndex)
             End Get
         End Property
@@ -470,40 +468,35 @@ Namespace FarPoint.Web.Spread
             intCount = Math.Max(0, intCount)
             If intCount < mItems.Count Then mItems.RemoveRange(intCount, mItems.Count - intCount)
             While mItems.Count < intCount
-                mItems.Add(New Row(Me))
+                mItems.Add(NewItem())
             End While
         End Sub
     End Class
 
     <Serializable()>
-    Public Class ColumnCollection
-        Private ReadOnly mItems As New List(Of Column)
-        Friend DefaultSize As Integer
+    Public Class RowCollection
+        Inherits AxisCollection(Of Row)
 
         Friend Sub New(ByVal intDefaultSize As Integer)
             DefaultSize = intDefaultSize
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return mItems.Count
-            End Get
-        End Property
+        Protected Overrides Function NewItem() As Row
+            Return New Row(Me)
+        End Function
+    End Class
 
-        Default Public ReadOnly Property Item(ByVal intIndex As Integer) As Column
-            Get
-                If intIndex < 0 OrElse intIndex >= mItems.Count Then Return New Column(Me)
-                Return mItems(intIndex)
-            End Get
-        End Property
+    <Serializable()>
+    Public Class ColumnCollection
+        Inherits AxisCollection(Of Column)
 
-        Friend Sub SetCount(ByVal intCount As Integer)
-            intCount = Math.Max(0, intCount)
-            If intCount < mItems.Count Then mItems.RemoveRange(intCount, mItems.Count - intCount)
-            While mItems.Count < intCount
-                mItems.Add(New Column(Me))
-            End While
+        Friend Sub New(ByVal intDefaultSize As Integer)
+            DefaultSize = intDefaultSize
         End Sub
+
+        Protected Overrides Function NewItem() As Column
+            Return New Column(Me)
+        End Function
     End Class
 
     ''' <summary>Cells by row and column, made when first asked for.</summary>

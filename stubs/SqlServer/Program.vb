@@ -9,8 +9,6 @@ Module modProgram
             Console.Error.WriteLine("usage: SqlServer <port> <datadir> <script.sql> [<script.sql> ...]")
             Return 2
         End If
-        ' varchar parameters arrive in the code page of the collation (932).
-        Encoding.RegisterProvider(CodePagesEncodingProvider.Instance)
         Dim objEngine As New clsEngine(strArgs(1))
         Try
             For Each strScript As String In strArgs.Skip(2)

@@ -181,7 +181,7 @@ Public Class clsEngine
             cmdRun.CommandText = strSql
             If dicParams IsNot Nothing Then
                 For Each kvpParam As KeyValuePair(Of String, Object) In dicParams
-                    If strSql.IndexOf(kvpParam.Key, StringComparison.OrdinalIgnoreCase) >= 0 Then cmdRun.Parameters.AddWithValue(kvpParam.Key, ToSqliteValue(kvpParam.Value))
+                    If strSql.IndexOf(kvpParam.Key, StringComparison.OrdinalIgnoreCase) >= 0 Then cmdRun.Parameters.AddWithValue(kvpParam.Key, kvpParam.Value)
                 Next
             End If
             Using rdrRun As SqliteDataReader = cmdRun.ExecuteReader
@@ -209,15 +209,6 @@ Public Class clsEngine
             End Using
         End Using
     End Sub
-
-    Private Shared Function ToSqliteValue(ByVal objValue As Object) As Object
-        If objValue Is Nothing Then Return DBNull.Value
-        If TypeOf objValue Is Date Then Return DirectCast(objValue, Date).ToString(DATE_FORMAT)
-        If TypeOf objValue Is Boolean Then Return If(DirectCast(objValue, Boolean), 1L, 0L)
-        If TypeOf objValue Is Decimal Then Return CDbl(objValue)
-        If TypeOf objValue Is Guid OrElse TypeOf objValue Is TimeSpan OrElse TypeOf objValue Is DateTimeOffset Then Return objValue.ToString
-        Return objValue
-    End Function
 
     ''' <summary>
     ''' The column's type: from SQLite's declared type when the values fit it, else from the values

@@ -11,11 +11,6 @@ Public Class clsTdsSession
     ' Japanese_CI_AS: LCID 0x411, ignore case, kana and width.
     Private Shared ReadOnly COLLATION As Byte() = {&H11, &H4, &HD0, &H0, &H0}
     Private Shared ReadOnly BASE_DATE As New Date(1900, 1, 1)
-    ' Fixed-length parameter types and the nullable type and size they are read as.
-    Private Shared ReadOnly FIXED_TYPES As New Dictionary(Of Integer, Integer()) From {
-        {&H30, {&H26, 1}}, {&H34, {&H26, 2}}, {&H38, {&H26, 4}}, {&H7F, {&H26, 8}}, {&H32, {&H68, 1}},
-        {&H3B, {&H6D, 4}}, {&H3E, {&H6D, 8}}, {&H3A, {&H6F, 4}}, {&H3D, {&H6F, 8}}, {&H7A, {&H6E, 4}}, {&H3C, {&H6E, 8}}}
-
     Private ReadOnly mobjClient As TcpClient
     Private ReadOnly mobjStream As NetworkStream
     Private ReadOnly mobjEngine As clsEngine
@@ -345,43 +340,24 @@ Public Class clsTdsSession
         End Select
     End Sub
 
-    ''' <summary>Reads one RPC parameter: TYPE_INFO, then its value (DBNull for NULL).</summary>
+    ''' <summary>Reads one RPC parameter: TYPE_INFO, then its value (DBNull for NULL). The program
+    ''' passes int and nvarchar values; a long statement text may come as ntext.</summary>
     Private Shared Function ReadValue(ByVal objIn As clsReader) As Object
         Dim intType As Integer = objIn.U8
         Dim intLength As Integer
         Select Case intType
             Case &H1F
                 Return DBNull.Value
-            Case &H30, &H34, &H38, &H7F, &H32, &H3B, &H3E, &H3A, &H3D, &H7A, &H3C
-                intLength = FIXED_TYPES(intType)(1)
-                intType = FIXED_TYPES(intType)(0)
-            Case &H26, &H68, &H6D, &H6E, &H6F, &H24
+            Case &H38
+                Return objIn.I32
+            Case &H26
                 objIn.U8()
                 intLength = objIn.U8
-            Case &H6A, &H6C
-                ' decimal: sign byte, then the unscaled value (little-endian).
-                objIn.U8() : objIn.U8()
-                Dim intScale As Integer = objIn.U8
-                intLength = objIn.U8
                 If intLength = 0 Then Return DBNull.Value
-                Dim blnPositive As Boolean = objIn.U8 = 1
-                Dim bytValue(15) As Byte
-                Array.Copy(objIn.Bytes(intLength - 1), bytValue, intLength - 1)
-                Return New Decimal(BitConverter.ToInt32(bytValue, 0), BitConverter.ToInt32(bytValue, 4), BitConverter.ToInt32(bytValue, 8), Not blnPositive, CByte(intScale))
-            Case &H28, &H29, &H2A, &H2B
-                ' date, time, datetime2, datetimeoffset: time in 10^-scale s, days since 0001-01-01, offset minutes.
-                Dim intScale As Integer = If(intType = &H28, 0, objIn.U8)
-                intLength = objIn.U8
-                If intLength = 0 Then Return DBNull.Value
-                Dim intTimeLength As Integer = intLength - If(intType = &H28, 3, If(intType = &H29, 0, If(intType = &H2A, 3, 5)))
-                Dim lngTicks As Long = objIn.UInt(intTimeLength) * CLng(Math.Pow(10, 7 - intScale))
-                If intType = &H29 Then Return New TimeSpan(lngTicks)
-                Dim dttValue As Date = New Date(1, 1, 1).AddDays(objIn.UInt(3)).AddTicks(lngTicks)
-                If intType = &H2B Then Return New DateTimeOffset(dttValue, TimeSpan.Zero).ToOffset(TimeSpan.FromMinutes(objIn.I16))
-                Return dttValue
-            Case &HE7, &HEF, &HA7, &HAF, &HA5, &HAD
+                Return If(intLength = 8, objIn.I64, If(intLength = 4, objIn.I32, CObj(CInt(objIn.UInt(intLength)))))
+            Case &HE7, &HEF
                 Dim intMax As Integer = objIn.U16
-                If intType <> &HA5 AndAlso intType <> &HAD Then objIn.Bytes(5)
+                objIn.Bytes(5)
                 Dim bytData As Byte()
                 If intMax = &HFFFF Then
                     bytData = objIn.Plp
@@ -389,34 +365,14 @@ Public Class clsTdsSession
                     intLength = objIn.U16
                     bytData = If(intLength = &HFFFF, Nothing, objIn.Bytes(intLength))
                 End If
-                Return DecodeBytes(intType, bytData)
-            Case &H63, &H23, &H22
-                ' ntext, text, image: 4-byte size, collation (not image), 4-byte length.
-                objIn.Bytes(If(intType = &H22, 4, 9))
+                Return If(bytData Is Nothing, CObj(DBNull.Value), Encoding.Unicode.GetString(bytData))
+            Case &H63
+                ' ntext: 4-byte size, collation, 4-byte length.
+                objIn.Bytes(9)
                 intLength = objIn.I32
-                Return DecodeBytes(intType, If(intLength = -1, Nothing, objIn.Bytes(intLength)))
+                Return If(intLength = -1, CObj(DBNull.Value), Encoding.Unicode.GetString(objIn.Bytes(intLength)))
             Case Else
                 Throw New clsSqlError(50000, "The SQL Server stand-in does not take parameters of TDS type 0x" & intType.ToString("X2") & ".")
-        End Select
-        If intLength = 0 Then Return DBNull.Value
-        Select Case intType
-            Case &H26 : Return If(intLength = 8, objIn.I64, If(intLength = 4, objIn.I32, CObj(CInt(objIn.UInt(intLength)))))
-            Case &H68 : Return objIn.U8 <> 0
-            Case &H6D : Return If(intLength = 8, BitConverter.ToDouble(objIn.Bytes(8), 0), CDbl(BitConverter.ToSingle(objIn.Bytes(4), 0)))
-            Case &H6E : Return If(intLength = 8, (CLng(objIn.I32) << 32) Or objIn.UInt(4), objIn.I32) / 10000D
-            Case &H6F
-                If intLength = 4 Then Return BASE_DATE.AddDays(objIn.U16).AddMinutes(objIn.U16)
-                Return BASE_DATE.AddDays(objIn.I32).AddMilliseconds(Math.Round(objIn.UInt(4) * 10 / 3.0))
-            Case Else : Return New Guid(objIn.Bytes(16))
-        End Select
-    End Function
-
-    Private Shared Function DecodeBytes(ByVal intType As Integer, ByVal bytData As Byte()) As Object
-        If bytData Is Nothing Then Return DBNull.Value
-        Select Case intType
-            Case &HE7, &HEF, &H63 : Return Encoding.Unicode.GetString(bytData)
-            Case &HA7, &HAF, &H23 : Return Encoding.GetEncoding(932).GetString(bytData)
-            Case Else : Return bytData
         End Select
     End Function
 
@@ -473,9 +429,6 @@ Public Class clsTdsSession
         End Function
         Public Function U16() As Integer
             Return CInt(UInt(2))
-        End Function
-        Public Function I16() As Short
-            Return BitConverter.ToInt16(Bytes(2), 0)
         End Function
         Public Function I32() As Integer
             Return BitConverter.ToInt32(Bytes(4), 0)

@@ -229,14 +229,14 @@ Namespace ASP
             Dim strTown As String
 
             'ユーザー
-            tblData = Me.GetTableParameters("SELECT [u_level] FROM [E_SENUSR] WHERE [u_id] = @ID;", cnnConnect, strErrorNoDB, _
+            tblData = Me.GetTable("SELECT [u_level] FROM [E_SENUSR] WHERE [u_id] = @ID;", cnnConnect, strErrorNoDB, _
                 New SqlParameter("@ID", SqlDbType.NVarChar, 20) With {.Value = strUserID})
             If tblData Is Nothing Then Return String.Empty
             If tblData.Rows.Count = 0 Then Return "ユーザーIDが登録されていません。"
             intLevel = CInt(tblData.Rows(0).Item("u_level"))
 
             '閲覧申出（承認済みのもの）
-            tblData = Me.GetTableParameters("SELECT [a_name],[a_address],[a_activities],[a_purpose],[a_tou],[a_maticd],[a_way] FROM [E_SENAPL]" _
+            tblData = Me.GetTable("SELECT [a_name],[a_address],[a_activities],[a_purpose],[a_tou],[a_maticd],[a_way] FROM [E_SENAPL]" _
                 & " WHERE [a_day] = @DAY AND [a_count] = @COUNT AND [a_approved] = 1;", cnnConnect, strErrorNoDB, _
                 New SqlParameter("@DAY", SqlDbType.NVarChar, 8) With {.Value = strApplyDay}, New SqlParameter("@COUNT", SqlDbType.Int) With {.Value = intApplyCount})
             If tblData Is Nothing Then Return String.Empty
@@ -257,7 +257,7 @@ Namespace ASP
             End With
 
             '閲覧者（複数のときは選択、住所は同じ順の ddlInspecterAdd に持つ）
-            tblData = Me.GetTableParameters("SELECT [i_count],[i_name],[i_address] FROM [E_SENINS] WHERE [a_day] = @DAY AND [a_count] = @COUNT ORDER BY [i_count];", _
+            tblData = Me.GetTable("SELECT [i_count],[i_name],[i_address] FROM [E_SENINS] WHERE [a_day] = @DAY AND [a_count] = @COUNT ORDER BY [i_count];", _
                 cnnConnect, strErrorNoDB, New SqlParameter("@DAY", SqlDbType.NVarChar, 8) With {.Value = strApplyDay}, New SqlParameter("@COUNT", SqlDbType.Int) With {.Value = intApplyCount})
             If tblData Is Nothing Then Return String.Empty
             If tblData.Rows.Count = 0 Then Return "閲覧者が登録されていません。"
@@ -285,7 +285,7 @@ Namespace ASP
             Me.ltrEntryDay.Text = If(tblData.Rows.Count > 1, String.Empty, Me.ddlEntryDay.Items(0).Text)
 
             '確認書類（種類は ddlIdentify に持つ）
-            tblData = Me.GetTableParameters("SELECT [k_key],[k_name] FROM [E_SENIDF] ORDER BY [k_order];", cnnConnect, strErrorNoDB)
+            tblData = Me.GetTable("SELECT [k_key],[k_name] FROM [E_SENIDF] ORDER BY [k_order];", cnnConnect, strErrorNoDB)
             If tblData Is Nothing Then Return String.Empty
             Me.ddlIdentify.Items.Clear()
             For Each dtrRow As DataRow In tblData.Rows
@@ -323,7 +323,7 @@ Namespace ASP
             Dim cnnConnect As SqlConnection = Me.CreateConnection()
             Dim strErrorNoDB As String = Me.OpenConnection(cnnConnect)
             If strErrorNoDB.Length = 0 Then
-                tblList = Me.GetTableParameters("SELECT a.[a_day],a.[a_count],a.[a_activities],a.[a_name],a.[a_address],i.[i_name],i.[i_address],i.[i_matters],a.[a_purpose],a.[a_tou],a.[a_maticd]" _
+                tblList = Me.GetTable("SELECT a.[a_day],a.[a_count],a.[a_activities],a.[a_name],a.[a_address],i.[i_name],i.[i_address],i.[i_matters],a.[a_purpose],a.[a_tou],a.[a_maticd]" _
                     & " FROM [E_SENAPL] a INNER JOIN [E_SENINS] i ON i.[a_day] = a.[a_day] AND i.[a_count] = a.[a_count]" _
                     & " WHERE a.[a_approved] = 1 AND a.[a_day] >= @FROM AND a.[a_day] <= @TO ORDER BY a.[a_day],a.[a_count],i.[i_count];", cnnConnect, strErrorNoDB, _
                     New SqlParameter("@FROM", SqlDbType.NVarChar, 8) With {.Value = strRange(0)}, New SqlParameter("@TO", SqlDbType.NVarChar, 8) With {.Value = strRange(1)})
@@ -420,27 +420,6 @@ Namespace ASP
             End If
             If strText.Length = 0 Then strText = "指定なし"
             Return strText
-        End Function
-
-        ''' <summary>
-        ''' パラメータ付きのSQLでテーブルを取得する。エラーのときは Nothing（strErrorNoDB にエラー内容）。
-        ''' </summary>
-        Private Function GetTableParameters(ByVal strSql As String, ByVal cnnConnect As SqlConnection, ByRef strErrorNoDB As String, ByVal ParamArray prmValues() As SqlParameter) As DataTable
-            Dim tblData As New DataTable
-            Try
-                Using cmdSelect As New SqlCommand(strSql, cnnConnect)
-                    cmdSelect.Parameters.AddRange(prmValues)
-                    Using adpSelect As New SqlDataAdapter(cmdSelect)
-                        adpSelect.Fill(tblData)
-                    End Using
-                End Using
-                strErrorNoDB = String.Empty
-                Return tblData
-            Catch ex As Exception
-                tblData.Dispose()
-                strErrorNoDB = ex.Message
-                Return Nothing
-            End Try
         End Function
 
 #End Region
