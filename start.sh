@@ -27,8 +27,8 @@ mkdir -p "$RUN_DIR/www/log" "$RUN_DIR/www/output"
 PIDS=()
 stop() {
     trap - INT TERM EXIT
-    [ -f "$RUN_DIR/nginx.pid" ] && kill "$(cat "$RUN_DIR/nginx.pid")" 2>/dev/null
-    for p in "${PIDS[@]}"; do kill "$p" 2>/dev/null; done
+    [ -f "$RUN_DIR/nginx.pid" ] && kill "$(cat "$RUN_DIR/nginx.pid")" 2>/dev/null || true
+    for p in "${PIDS[@]}"; do kill "$p" 2>/dev/null || true; done
     wait 2>/dev/null
 }
 trap stop INT TERM EXIT

@@ -84,6 +84,7 @@ Public Class PersonalTests
         Dim strFirst As String = ListNames(objWeb)(0)
         objWeb.Press("btnListPageNext")
         Assert.NotEqual(strFirst, ListNames(objWeb)(0))
+        Assert.Contains(cTitleList, objWeb.Html)
         objWeb.Press("btnListPagePrev")
         Assert.Equal(strFirst, ListNames(objWeb)(0))
 

@@ -87,6 +87,10 @@ Public Class SamplingTests
         Assert.Contains("10人おき", objWeb.Html)
         Assert.Equal(intView + 5, LogLines("20261201_003_*.log"))
         Assert.Equal(intCondition + 1, LogLines("SC20261201_003_*.log"))
+        ' 性別に触れずに検索しても「限定しない」と同じ人が出る
+        objWeb = SignIn()
+        objWeb.Press("btnSearch", "txtGetCount", "5", "txtGetSkip", "10", "txtGetStart", "3")
+        Assert.Equal({"山田　一郎", "阿部　学", "遠藤　真由美", "坂本　直人", "吉田　由美"}, Names(objWeb))
     End Sub
 
     <Fact>
@@ -98,13 +102,18 @@ Public Class SamplingTests
         Assert.Equal("ファイル出力を実行する権限がありません。", objWeb.InputValue("hidMessage"))
 
         Dim strDir As String = IO.Path.Combine(Environment.GetEnvironmentVariable("RUN_DIR"), "www", "output")
-        Dim intFiles As Integer = IO.Directory.GetFiles(strDir, "20261201_003_*.xls").Length
         objWeb = SignIn("user8")
         Search(objWeb, "3", "2", "1")
         Assert.DoesNotMatch("id=""btnOutputFile""[^>]*visibility", objWeb.Html)
+        Dim strBefore() As String = IO.Directory.GetFiles(strDir, "20261201_003_*.xls")
         objWeb.Press("btnOutputFile")
         Assert.Matches("^attachment; filename=""output\d{14}\.xls""$", objWeb.Headers("Content-Disposition"))
-        Assert.Equal(intFiles + 1, IO.Directory.GetFiles(strDir, "20261201_003_*.xls").Length)
+        Dim strNew() As String = IO.Directory.GetFiles(strDir, "20261201_003_*.xls").Except(strBefore).ToArray()
+        Assert.Single(strNew)
+        ' 見出し 2 行と、1 人 2 行で 3 人分
+        Using stmFile As New IO.FileStream(strNew(0), IO.FileMode.Open, IO.FileAccess.Read)
+            Assert.Equal(2 + 3 * 2, New NPOI.HSSF.UserModel.HSSFWorkbook(stmFile).GetSheetAt(0).PhysicalNumberOfRows)
+        End Using
     End Sub
 
     <Fact>
@@ -113,6 +122,7 @@ Public Class SamplingTests
         Assert.Equal(20, Search(objWeb, "30", "2", "1").Length)
         objWeb.Press("btnListPageNext")
         Assert.Equal(10, Names(objWeb).Length)
+        Assert.Contains("<h1 class=""cssTitle"">抽出一覧 令和6年9月2日登録選挙人名簿</h1>", objWeb.Html)
         objWeb.Press("btnPause")
         Assert.True(objWeb.Has("btnEndPause"))
         objWeb.Press("btnEndPause")
@@ -121,8 +131,12 @@ Public Class SamplingTests
         Assert.Equal("30", objWeb.InputValue("txtGetCount"))
         objWeb.Press("btnInputClear")
         Assert.Equal("", objWeb.InputValue("txtGetCount"))
-        ' クリアで性別も未選択になる（何も送られない）が、終了はできる
-        objWeb.Press("btnEnd")
+        ' クリアしても、設定で固定の「転出者を除く」は外れず、性別は「限定しない」に戻る
+        Assert.Matches("id=""chkOtherSkipMoved""[^>]*disabled=""disabled"" checked=""checked""", objWeb.Html)
+        Assert.Matches("id=""rdoSexAll""[^>]*checked=""checked""", objWeb.Html)
+        objWeb.Press("btnSearch", "txtGetCount", "5", "txtGetSkip", "10", "txtGetStart", "3")
+        Assert.Equal("吉田　由美", Names(objWeb).Last())
+        objWeb.Press("btnEnd2")
         Assert.EndsWith("/login.aspx", objWeb.Url)
         objWeb.GetPage("sampling.aspx")
         Assert.EndsWith("/login.aspx", objWeb.Url)

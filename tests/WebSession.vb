@@ -79,13 +79,14 @@ Public Class WebSession
         Return Post(Nothing, objAll)
     End Function
 
-    ''' <summary>フォームの現在値：input（チェックされていない checkbox/radio を除く）、選択中の option、textarea</summary>
+    ''' <summary>フォームの現在値：input（無効のものと、チェックされていない checkbox/radio を除く）、選択中の option、textarea</summary>
     Public Function FormFields() As Dictionary(Of String, String)
         Dim objForm As New Dictionary(Of String, String)
         For Each objTag As Match In Regex.Matches(Html, "<input\b[^>]*>", RegexOptions.IgnoreCase)
             Dim strType As String = Attr(objTag.Value, "type").ToLower()
             Dim strName As String = Attr(objTag.Value, "name")
             If strName.Length = 0 OrElse strType = "submit" OrElse strType = "button" OrElse strType = "image" Then Continue For
+            If Regex.IsMatch(objTag.Value, "\sdisabled\b") Then Continue For
             If (strType = "checkbox" OrElse strType = "radio") AndAlso Not Regex.IsMatch(objTag.Value, "\schecked\b") Then Continue For
             objForm(strName) = If(strType = "checkbox" AndAlso Attr(objTag.Value, "value").Length = 0, "on", Attr(objTag.Value, "value"))
         Next

@@ -338,6 +338,7 @@ Public Class personal
         shtMain = Nothing
         If strKeys Is Nothing Then
             hidMessage.Value = "表の選択を確認してください。"
+            Me.Header.Title = GetMainViewTitle()
             Exit Sub
         End If
 
@@ -946,6 +947,7 @@ Public Class personal
         Dim strError As String
         Dim strInfo As String = String.Empty
         strError = ActionListPageButton(sender, strInfo, "")
+        Me.Header.Title = GetMainViewTitle()
         If strError.Length > 0 Then
             SetDBError(strError)
         ElseIf strInfo.Length > 0 Then

@@ -937,6 +937,7 @@ Public Class sampling
         ' Those literals are kept across postbacks with the rest of the page state.
         strListClass = "rowPlas" & Me.GetShowSearchCount.ToString
         strErrorNoDB = Me.ActionListPageButton(sender, strMessage, strListClass)
+        Me.Header.Title = Me.GetMainViewTitle
         If strErrorNoDB.Length > 0 Then
             Me.SetDBError(strErrorNoDB)
         ElseIf strMessage.Length > 0 Then
@@ -947,7 +948,7 @@ Public Class sampling
     Protected Sub btnInputClear_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnInputClear.Click
         Me.txtAge1.Text = String.Empty
         Me.txtAge2.Text = String.Empty
-        Me.rdoSexAll.Checked = False
+        Me.rdoSexAll.Checked = True
         Me.rdoSexOnlyM.Checked = False
         Me.rdoSexOnlyF.Checked = False
         Me.txtInputTown.Text = String.Empty
@@ -955,7 +956,7 @@ Public Class sampling
         Me.txtInputGou.Text = String.Empty
         Me.txtInputEda.Text = String.Empty
         Me.txtInputWard.Text = String.Empty
-        Me.chkOtherSkipMoved.Checked = False
+        Me.chkOtherSkipMoved.Checked = Not Me.chkOtherSkipMoved.Enabled
         Me.chkOtherOnlyFirst.Checked = False
         Me.chkAllShow.Checked = False
         Me.txtGetCount.Text = String.Empty
@@ -1543,9 +1544,9 @@ Public Class sampling
             If strReturns.Length > 0 Then
                 strReturns &= " AND "
             End If
-            ' When no sex option is checked, as after btnInputClear, the sex filter is not
-            ' dropped. Instead the column must equal the text of Integer.MinValue, which is
-            ' neither of the two codes used above.
+            ' When no sex option is checked, the sex filter is not dropped. Instead the column
+            ' must equal the text of Integer.MinValue, which is neither of the two codes used
+            ' above.
             strReturns &= "d.[d_sex]='" & Integer.MinValue.ToString & "'"
         End If
 

@@ -381,22 +381,6 @@ Public Class clsBasePage
         End If
         Return bolHasInput
     End Function
-    ''' <summary>
-    ''' Mono checks a radio group's posted value against event validation even when none of the
-    ''' group is checked (no value posted), and refuses the postback. The empty value of each radio
-    ''' group is therefore registered while the page renders.
-    ''' </summary>
-    Protected Overrides Sub Render(ByVal writer As System.Web.UI.HtmlTextWriter)
-        Render_RegisterRadioGroups(Me)
-        MyBase.Render(writer)
-    End Sub
-    Private Sub Render_RegisterRadioGroups(ByVal ctlParent As System.Web.UI.Control)
-        For Each ctlChild As System.Web.UI.Control In ctlParent.Controls
-            Dim rdoChild As System.Web.UI.WebControls.RadioButton = TryCast(ctlChild, System.Web.UI.WebControls.RadioButton)
-            If Not rdoChild Is Nothing Then ClientScript.RegisterForEventValidation(rdoChild.GroupName)
-            Render_RegisterRadioGroups(ctlChild)
-        Next
-    End Sub
 #End Region
 
 End Class

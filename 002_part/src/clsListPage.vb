@@ -723,9 +723,8 @@ Public Class clsListPage
             mListDataCount = 0
             If Not mListSave Is Nothing Then
                 For ListIndex As Int32 = 0 To mListSave.Count - 1
-                    ' Each record takes two items in a page, so this total is twice the record
-                    ' count.
-                    mListDataCount += CType(mListSave.Item(ListIndex), ArrayList).Count
+                    ' Each record takes two items in a page.
+                    mListDataCount += CType(mListSave.Item(ListIndex), ArrayList).Count \ 2
                 Next
             End If
 

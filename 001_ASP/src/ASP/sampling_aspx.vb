@@ -206,9 +206,9 @@ Namespace ASP
             ctrl.ID = "rdoSexAll"
             ctrl.Text = "限定しない"
             ' All three radio buttons share GroupName rdoSex, so the browser lets only one of them
-            ' be checked. None is checked here. When none is checked, no value for the group is
-            ' posted.
+            ' be checked. This one, no restriction, is checked when the page opens.
             ctrl.GroupName = "rdoSex"
+            ctrl.Checked = True
             Return ctrl
         End Function
 
