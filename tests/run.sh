@@ -17,7 +17,7 @@ grep -q "^http://" "$RUN_DIR/start.log" || { cat "$RUN_DIR/start.log"; kill $STA
 export SITE_URL="http://127.0.0.1:$WEB_PORT/"
 export RUN_DIR
 RUNNER=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
-MONO_IOMAP=all mono "$RUNNER" tests/bin/Debug/net48/Tests.dll -noshadow -xml "$RUN_DIR/results.xml" "$@"
+MONO_IOMAP=all mono "$RUNNER" tests/bin/Debug/net48/Tests.dll -noshadow -noappdomain -parallel none -xml "$RUN_DIR/results.xml" "$@"
 RC=$?
 kill $START_PID; wait $START_PID 2>/dev/null
 python3 - "$RUN_DIR/results.xml" <<'PY'
