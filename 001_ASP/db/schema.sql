@@ -67,6 +67,50 @@ CREATE TABLE [E_SENLAY] (
 )
 GO
 
+-- サインイン（login.aspx）: ユーザー、閲覧申出、閲覧者、確認書類の種類
+-- ユーザー（レベル 1: 抄本検索、2: 特定個人まで、4: 抽出一覧まで、8: 抽出一覧のファイル出力まで）
+CREATE TABLE [E_SENUSR] (
+    [u_id] nvarchar(20) NOT NULL PRIMARY KEY,
+    [u_name] nvarchar(40) NOT NULL,
+    [u_level] int NOT NULL
+)
+GO
+-- 閲覧申出（閲覧番号 = a_day + a_count の3桁、例 20261201001）
+-- a_tou / a_maticd: 対象者の範囲（投票区・町丁目コードのカンマ区切り、NULL = 指定なし）
+-- a_way: 閲覧方法（1 抄本検索、2 特定個人、3 抽出一覧）、a_approved: 承認（1 = 承認済み）
+CREATE TABLE [E_SENAPL] (
+    [a_day] nvarchar(8) NOT NULL,
+    [a_count] int NOT NULL,
+    [a_name] nvarchar(60) NOT NULL,
+    [a_address] nvarchar(200) NULL,
+    [a_activities] nvarchar(200) NULL,
+    [a_purpose] nvarchar(200) NULL,
+    [a_tou] nvarchar(200) NULL,
+    [a_maticd] nvarchar(200) NULL,
+    [a_way] int NOT NULL,
+    [a_approved] int NOT NULL,
+    PRIMARY KEY ([a_day], [a_count])
+)
+GO
+-- 閲覧者（申出ごとの番号 i_count、i_matters: 閲覧者に関する事項）
+CREATE TABLE [E_SENINS] (
+    [a_day] nvarchar(8) NOT NULL,
+    [a_count] int NOT NULL,
+    [i_count] int NOT NULL,
+    [i_name] nvarchar(60) NOT NULL,
+    [i_address] nvarchar(200) NULL,
+    [i_matters] nvarchar(200) NULL,
+    PRIMARY KEY ([a_day], [a_count], [i_count])
+)
+GO
+-- 確認書類の種類（k_order の順に表示）
+CREATE TABLE [E_SENIDF] (
+    [k_key] nvarchar(4) NOT NULL PRIMARY KEY,
+    [k_name] nvarchar(40) NOT NULL,
+    [k_order] int NOT NULL
+)
+GO
+
 USE [SENDAI1]
 GO
 
@@ -227,51 +271,4 @@ GO
 
 CREATE VIEW [E_ELNOLIO] AS
 SELECT * FROM [E_SENDAI]
-GO
-
--- sign-in
--- サインイン（login.aspx）: ユーザー、閲覧申出、閲覧者、確認書類の種類
-USE [SENCOM]
-GO
--- ユーザー（レベル 1: 抄本検索、2: 特定個人まで、4: 抽出一覧まで、8: 抽出一覧のファイル出力まで）
-CREATE TABLE [E_SENUSR] (
-    [u_id] nvarchar(20) NOT NULL PRIMARY KEY,
-    [u_name] nvarchar(40) NOT NULL,
-    [u_level] int NOT NULL
-)
-GO
--- 閲覧申出（閲覧番号 = a_day + a_count の3桁、例 20261201001）
--- a_tou / a_maticd: 対象者の範囲（投票区・町丁目コードのカンマ区切り、NULL = 指定なし）
--- a_way: 閲覧方法（1 抄本検索、2 特定個人、3 抽出一覧）、a_approved: 承認（1 = 承認済み）
-CREATE TABLE [E_SENAPL] (
-    [a_day] nvarchar(8) NOT NULL,
-    [a_count] int NOT NULL,
-    [a_name] nvarchar(60) NOT NULL,
-    [a_address] nvarchar(200) NULL,
-    [a_activities] nvarchar(200) NULL,
-    [a_purpose] nvarchar(200) NULL,
-    [a_tou] nvarchar(200) NULL,
-    [a_maticd] nvarchar(200) NULL,
-    [a_way] int NOT NULL,
-    [a_approved] int NOT NULL,
-    PRIMARY KEY ([a_day], [a_count])
-)
-GO
--- 閲覧者（申出ごとの番号 i_count、i_matters: 閲覧者に関する事項）
-CREATE TABLE [E_SENINS] (
-    [a_day] nvarchar(8) NOT NULL,
-    [a_count] int NOT NULL,
-    [i_count] int NOT NULL,
-    [i_name] nvarchar(60) NOT NULL,
-    [i_address] nvarchar(200) NULL,
-    [i_matters] nvarchar(200) NULL,
-    PRIMARY KEY ([a_day], [a_count], [i_count])
-)
-GO
--- 確認書類の種類（k_order の順に表示）
-CREATE TABLE [E_SENIDF] (
-    [k_key] nvarchar(4) NOT NULL PRIMARY KEY,
-    [k_name] nvarchar(40) NOT NULL,
-    [k_order] int NOT NULL
-)
 GO
