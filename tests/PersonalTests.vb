@@ -38,7 +38,9 @@ Public Class PersonalTests
         objWeb.Press("btnPage")
         Assert.Equal("1～2頁まで", objWeb.Text("lblInputNumArea"))
         objWeb.Press("btnEndInputNum", "txtInputNum", "1")
-        objWeb.Press("btnLine")
+        objWeb.Press("btnLine", "txtLineNum", "123456")
+        ' 入力欄の桁数（4）を超える数は 4 桁の最大値にしてパネルに渡す
+        Assert.Equal("9999", objWeb.InputValue("txtInputNum"))
         objWeb.Press("btnEndInputNum", "txtInputNum", "1")
         Assert.Equal({"1", "1", "1"}, {objWeb.InputValue("txtBookNum"), objWeb.InputValue("txtPageNum"), objWeb.InputValue("txtLineNum")})
         ' パネルを閉じても入力済みの条件は残る

@@ -298,9 +298,9 @@ Partial Public Class inspection
         ' Empty or non-numeric input leaves inputNum at Integer.MinValue, and the entry box then
         ' opens empty.
         If inputNumText.Length > 0 AndAlso TryIntegerParse(inputNumText, inputNum) = True Then
-            ' The value is clamped to 0 … 10^(MaxLength+1) − 1. For example, MaxLength 3 with
-            ' 12345 becomes 9999.
-            Dim i As Integer = Math.Pow(10, inputNumSource.MaxLength + 1)
+            ' The value is clamped to 0 … 10^MaxLength − 1. For example, MaxLength 3 with
+            ' 12345 becomes 999.
+            Dim i As Integer = Math.Pow(10, inputNumSource.MaxLength)
             If inputNum < 0 Then
                 inputNum = 0
             ElseIf inputNum >= i Then
@@ -433,7 +433,7 @@ Partial Public Class inspection
             wkResult = (wkFlagShowInfo IsNot Nothing)
             If wkResult = True Then
                 errMessage = SetFlagDirectSearch(SqlConn)
-                wkResult = (wkFlagShowInfo IsNot Nothing)
+                wkResult = errMessage.Length = 0
             End If
         End If
 

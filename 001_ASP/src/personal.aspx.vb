@@ -512,9 +512,9 @@ Public Class personal
             strShowText = sprInput.Text.Trim
             If strShowText.Length > 0 AndAlso TryIntegerParse(strShowText, intInputNumber) Then
                 Dim intMaxValue As Integer
-                ' The cap is 10 to the power MaxLength + 1. With MaxLength 3 it is 10000, so the
-                ' number is clamped to the range 0 to 9999, and negative numbers become 0.
-                intMaxValue = CType(10 ^ (sprInput.MaxLength + 1), Integer)
+                ' The cap is 10 to the power MaxLength. With MaxLength 3 it is 1000, so the
+                ' number is clamped to the range 0 to 999, and negative numbers become 0.
+                intMaxValue = CType(10 ^ sprInput.MaxLength, Integer)
                 Select Case intInputNumber
                     Case Is < 0
                         intInputNumber = 0
@@ -974,6 +974,7 @@ Public Class personal
         ' history button stays disabled until SetDetailsView finishes without error.
         Session.Remove("S_PERSONAL_HISTORY_AREA")
         Session.Remove("S_PERSONAL_HISTORY_NUMBER")
+        txtDetails00.Text = String.Empty
         txtDetails01.Text = String.Empty
         txtDetails02.Text = String.Empty
         txtDetails03.Text = String.Empty

@@ -272,6 +272,7 @@ Public Class sampling
             If blnNext Then
                 Dim intLayout As Short = 2
                 strErrorNoDB = Me.SetListLayout(cnnConnect, intLayout)
+                blnNext = strErrorNoDB.Length = 0
             End If
 
             ' 総登録数
@@ -453,9 +454,9 @@ Public Class sampling
         Dim strInputNumber As String = txtHidden.Text.Trim
         Dim intInputNumber As Integer = Integer.MinValue
         If strInputNumber.Length > 0 AndAlso Me.TryIntegerParse(strInputNumber, intInputNumber) Then
-            Dim intTemp As Integer = CType(10 ^ (txtHidden.MaxLength + 1), Integer)
-            ' Negative numbers become 0, and large ones are capped at 10^(MaxLength+1) - 1.
-            ' Example: MaxLength 3 gives a cap of 9999. Empty or unparsable input opens a blank
+            Dim intTemp As Integer = CType(10 ^ txtHidden.MaxLength, Integer)
+            ' Negative numbers become 0, and large ones are capped at 10^MaxLength - 1.
+            ' Example: MaxLength 3 gives a cap of 999. Empty or unparsable input opens a blank
             ' popup.
             Select Case intInputNumber
                 Case Is < 0
@@ -853,33 +854,33 @@ Public Class sampling
             ' A code not found in the picker is still shown, wrapped as 町丁目(code), so the
             ' condition is never hidden.
             If ltrAddress.Text.Length < 1 Then
-                ltrAddress.Text = "町丁目(" & Me.txtInputTown.Text & ")"
+                ltrAddress.Text = "町丁目(" & Me.Server.HtmlEncode(Me.txtInputTown.Text) & ")"
             End If
         End If
         If strAddress(1).Length > 0 Then
             If ltrAddress.Text.Length > 0 Then
                 ltrAddress.Text &= "&nbsp;"
             End If
-            ltrAddress.Text &= Me.txtInputBan.Text & "番"
+            ltrAddress.Text &= Me.Server.HtmlEncode(Me.txtInputBan.Text) & "番"
         End If
         If strAddress(2).Length > 0 Then
             If ltrAddress.Text.Length > 0 Then
                 ltrAddress.Text &= "&nbsp;"
             End If
-            ltrAddress.Text &= Me.txtInputGou.Text & "号"
+            ltrAddress.Text &= Me.Server.HtmlEncode(Me.txtInputGou.Text) & "号"
         End If
         ' The branch number joins the most specific part before it. Example: ban 12, gou 3 and
         ' branch 4 show as 12番 3号－4. Without a gou it is 12番の4. If town, ban and gou are all
         ' empty, the text is still empty at this point, so assigning here loses nothing.
         If strAddress(3).Length > 0 Then
             If strAddress(2).Length > 0 Then
-                ltrAddress.Text &= "－" & Me.txtInputEda.Text
+                ltrAddress.Text &= "－" & Me.Server.HtmlEncode(Me.txtInputEda.Text)
             ElseIf strAddress(1).Length > 0 Then
-                ltrAddress.Text &= "の" & Me.txtInputEda.Text
+                ltrAddress.Text &= "の" & Me.Server.HtmlEncode(Me.txtInputEda.Text)
             ElseIf strAddress(0).Length > 0 Then
-                ltrAddress.Text &= "&nbsp;枝番(" & Me.txtInputEda.Text & ")"
+                ltrAddress.Text &= "&nbsp;枝番(" & Me.Server.HtmlEncode(Me.txtInputEda.Text) & ")"
             Else
-                ltrAddress.Text = "枝番(" & Me.txtInputEda.Text & ")"
+                ltrAddress.Text = "枝番(" & Me.Server.HtmlEncode(Me.txtInputEda.Text) & ")"
             End If
         End If
         trAddress.Visible = ltrAddress.Text.Length > 0

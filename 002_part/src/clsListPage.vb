@@ -2467,7 +2467,7 @@ Public Class clsListPage
 
 
             Else
-                mPagerBase.Visible = False
+                If Not mPagerBase Is Nothing Then mPagerBase.Visible = False
                 mListBase.CssClass = "cssDivListBase"
                 If strCssNameAdd.Length > 0 Then
                     mListBase.CssClass &= " " & strCssNameAdd
@@ -3487,7 +3487,7 @@ Public Class clsListPage
         End With
 
         ' Tells the client script to scroll back to the top-left after the rows are rebuilt.
-        mResetScroll.Value = "c;" & mList.ID & ";0;0;"
+        If Not mResetScroll Is Nothing Then mResetScroll.Value = "c;" & mList.ID & ";0;0;"
 
     End Sub
 
