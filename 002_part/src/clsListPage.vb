@@ -153,7 +153,7 @@ Public Class clsListPage
     ''' </summary>
     Private Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim PageState As Int32 = Int32.MinValue
-        Dim PagerLevel As Int32 = Int32.MinValue
+        Dim RequiredLevel As Int32 = Int32.MinValue
 
         '----------------------------------------------
         '　ページの表示可否を確認　（不正アクセス防止）
@@ -161,13 +161,13 @@ Public Class clsListPage
         Select Case CType(sender, System.Web.UI.Page).GetType.Name
             Case "inspection_aspx"
                 PageState = 0
-                PagerLevel = 1
+                RequiredLevel = 1
             Case "personal_aspx"
                 PageState = 1
-                PagerLevel = 2
+                RequiredLevel = 2
             Case "sampling_aspx"
                 PageState = 2
-                PagerLevel = 4
+                RequiredLevel = 4
             Case "layout_aspx"
                 Exit Sub
         End Select
@@ -186,7 +186,7 @@ Public Class clsListPage
                 If Not bolClear Then bolClear = (Not LoginTakeOutSession())
                 If Not bolClear Then bolClear = (mUserID.Length = 0)
                 ' Minimum levels: 1 for inspection, 2 for personal, 4 for sampling.
-                If Not bolClear Then bolClear = (mLevel < PagerLevel)
+                If Not bolClear Then bolClear = (mLevel < RequiredLevel)
             Catch ex As Exception
                 bolClear = True
             End Try
@@ -493,21 +493,21 @@ Public Class clsListPage
     Public Function GetChangesText(ByRef dtrRow As DataRow, ByRef dtlChanges As DataTable, ByRef bolOnlyTop As Boolean, ByRef FormatJP As Globalization.DateTimeFormatInfo, ByRef FormatGG As Globalization.DateTimeFormatInfo) As ArrayList
         Dim alResult As New ArrayList
         Dim ValueName As String = Nothing
-        Dim ChgText As String
+        Dim ChgCode As String
         Dim ChgDate As DateTime
 
         For ChangeNum As Int32 = 0 To dtlChanges.Rows.Count - 1
             ValueName = Nothing
-            ChgText = dtlChanges.Rows.Item(ChangeNum)("Value").ToString
+            ChgCode = dtlChanges.Rows.Item(ChangeNum)("Value").ToString
             ' When the same code sits in more than one column, the order here decides: move-out
             ' first, then election-office 1 and 2, then resident register.
-            If ChgText.Equals(dtrRow("転出異動事由").ToString) Then
+            If ChgCode.Equals(dtrRow("転出異動事由").ToString) Then
                 ValueName = "転出異動日"
-            ElseIf ChgText.Equals(dtrRow("選管異動事由1").ToString) Then
+            ElseIf ChgCode.Equals(dtrRow("選管異動事由1").ToString) Then
                 ValueName = "選管異動日1"
-            ElseIf ChgText.Equals(dtrRow("選管異動事由2").ToString) Then
+            ElseIf ChgCode.Equals(dtrRow("選管異動事由2").ToString) Then
                 ValueName = "選管異動日2"
-            ElseIf ChgText.Equals(dtrRow("住基異動事由").ToString) Then
+            ElseIf ChgCode.Equals(dtrRow("住基異動事由").ToString) Then
                 ValueName = "住基異動日"
 
             End If
@@ -669,8 +669,8 @@ Public Class clsListPage
             Dim DataKey As String
             Dim DataText As String
             Dim DataKeys() As String
-            Dim DataText2(,) As String
-            Dim DataIndex2 As Int32
+            Dim DataTexts(,) As String
+            Dim DataIndexCol As Int32
 
             For DataNum As Int32 = 0 To ListCount - 1
                 DataCurr = New ArrayList
@@ -687,9 +687,9 @@ Public Class clsListPage
 
                 ' The stored count is in records, not items. Each record is read back as a [text
                 ' array, key array] pair.
-                For DataNum2 As Int32 = 0 To DataCount - 1
-                    DataKey = NameKey.Replace("{@Data}", DataNum2.ToString)
-                    DataText = NameText.Replace("{@Data}", DataNum2.ToString)
+                For RecordNum As Int32 = 0 To DataCount - 1
+                    DataKey = NameKey.Replace("{@Data}", RecordNum.ToString)
+                    DataText = NameText.Replace("{@Data}", RecordNum.ToString)
 
                     '[0]Text配列[1]Key配列でのデータを作成
                     DataKeys = New String(5) {}
@@ -701,16 +701,16 @@ Public Class clsListPage
                     ' The text array takes its shape from the current layout. The layout must have
                     ' the same header rows and columns as when the list was saved, or cells are
                     ' read into the wrong places.
-                    DataText2 = New String(mList.ActiveSheetView.ColumnHeader.Rows.Count - 1, mList.ActiveSheetView.Columns.Count - 1) {}
-                    For DataIndex = 0 To UBound(DataText2, 1)
-                        For DataIndex2 = 0 To UBound(DataText2, 2)
-                            DataText2(DataIndex, DataIndex2) = DirectCast(Session.Contents(DataText.Replace("{@Row}", DataIndex.ToString).Replace("{@Col}", DataIndex2.ToString)), String)
+                    DataTexts = New String(mList.ActiveSheetView.ColumnHeader.Rows.Count - 1, mList.ActiveSheetView.Columns.Count - 1) {}
+                    For DataIndex = 0 To UBound(DataTexts, 1)
+                        For DataIndexCol = 0 To UBound(DataTexts, 2)
+                            DataTexts(DataIndex, DataIndexCol) = DirectCast(Session.Contents(DataText.Replace("{@Row}", DataIndex.ToString).Replace("{@Col}", DataIndexCol.ToString)), String)
                         Next
                     Next
 
                     ' The text array must come before the keys. WriteSaveData reads even items as
                     ' text and odd items as keys.
-                    DataCurr.Add(DataText2)
+                    DataCurr.Add(DataTexts)
                     DataCurr.Add(DataKeys)
 
                 Next
@@ -810,19 +810,14 @@ Public Class clsListPage
     ''' </summary>
     Public Function GetListStateDataSql() As String
         Dim strStateData As String
-        Dim iShowIndex As Int32
 
-        iShowIndex = 0
-        strStateData = Me.GetListStateSql(iShowIndex) & "AS[条件該当" & FLAG_SHOW_INDEX_DV該当.ToString & "]"
+        strStateData = Me.GetListStateSql(FLAG_SHOW_INDEX_DV該当) & "AS[条件該当" & FLAG_SHOW_INDEX_DV該当.ToString & "]"
 
-        iShowIndex = 1
-        strStateData &= "," & Me.GetListStateSql(iShowIndex) & "AS[条件該当" & FLAG_SHOW_INDEX_十一条該当.ToString & "]"
+        strStateData &= "," & Me.GetListStateSql(FLAG_SHOW_INDEX_十一条該当) & "AS[条件該当" & FLAG_SHOW_INDEX_十一条該当.ToString & "]"
 
-        iShowIndex = 2
-        strStateData &= "," & Me.GetListStateSql(iShowIndex) & "AS[条件該当" & FLAG_SHOW_INDEX_抹消者該当.ToString & "]"
+        strStateData &= "," & Me.GetListStateSql(FLAG_SHOW_INDEX_抹消者該当) & "AS[条件該当" & FLAG_SHOW_INDEX_抹消者該当.ToString & "]"
 
-        iShowIndex = 3
-        strStateData &= "," & Me.GetListStateSql(iShowIndex) & "AS[条件該当" & FLAG_SHOW_INDEX_転出者該当.ToString & "]"
+        strStateData &= "," & Me.GetListStateSql(FLAG_SHOW_INDEX_転出者該当) & "AS[条件該当" & FLAG_SHOW_INDEX_転出者該当.ToString & "]"
 
         GetListStateDataSql = strStateData
 
@@ -882,13 +877,13 @@ Public Class clsListPage
     Public Function GetListStateWhereSql(ByRef intFlagShow As Int32()) As String
         Dim strWhere As String = String.Empty
 
-        For ShowFlagInto As Int32 = 0 To intFlagShow.Length - 1
-            Select Case intFlagShow(ShowFlagInto)
+        For ShowFlagIndex As Int32 = 0 To intFlagShow.Length - 1
+            Select Case intFlagShow(ShowFlagIndex)
                 Case FLAG_VIEW_DISPLAY, FLAG_VIEW_EMPTY
                     Continue For
             End Select
             If strWhere.Length > 0 Then strWhere &= " AND "
-            strWhere &= GetListStateSql(ShowFlagInto) & "=0"
+            strWhere &= GetListStateSql(ShowFlagIndex) & "=0"
         Next
 
         GetListStateWhereSql = strWhere
@@ -1046,22 +1041,22 @@ Public Class clsListPage
             KeyFind = KeyView.Find(1S)
             If KeyFind >= 0 Then
                 KeyValue = TableKey.Rows(KeyFind).Item("Value").ToString
-                TryIntegerParse(KeyValue, drvFormat, intFlagShow(0))
+                TryIntegerParse(KeyValue, drvFormat, intFlagShow(FLAG_SHOW_INDEX_DV該当))
             End If
             KeyFind = KeyView.Find(2S)
             If KeyFind >= 0 Then
                 KeyValue = TableKey.Rows(KeyFind).Item("Value").ToString
-                TryIntegerParse(KeyValue, drvFormat, intFlagShow(1))
+                TryIntegerParse(KeyValue, drvFormat, intFlagShow(FLAG_SHOW_INDEX_十一条該当))
             End If
             KeyFind = KeyView.Find(3S)
             If KeyFind >= 0 Then
                 KeyValue = TableKey.Rows(KeyFind).Item("Value").ToString
-                TryIntegerParse(KeyValue, drvFormat, intFlagShow(2))
+                TryIntegerParse(KeyValue, drvFormat, intFlagShow(FLAG_SHOW_INDEX_抹消者該当))
             End If
             KeyFind = KeyView.Find(4S)
             If KeyFind >= 0 Then
                 KeyValue = TableKey.Rows(KeyFind).Item("Value").ToString
-                TryIntegerParse(KeyValue, drvFormat, intFlagShow(3))
+                TryIntegerParse(KeyValue, drvFormat, intFlagShow(FLAG_SHOW_INDEX_転出者該当))
             End If
 
             If Not bolOnlyFlagShow Then
@@ -1179,8 +1174,6 @@ Public Class clsListPage
             Exit Function
         End If
 
-        Dim bolTranslate As Boolean = (Not tblCode Is Nothing)
-
         sqlMaster = "SELECT [c_key]AS[Value],[c_data]AS[Text] FROM " & tblName
         If tblCode.Rows.Count > 0 Then
             ' Left-pads the lookup key to the register's width. With 3 places, key "7" becomes
@@ -1251,12 +1244,12 @@ Public Class clsListPage
         Dim ssnLastPageFind As String = String.Empty
         Dim ssnLastLineFind As String = String.Empty
 
-        Dim ssnNumberArea1 As String = String.Empty
-        Dim ssnNumberArea2 As String = String.Empty
-        Dim ssnNumberArea3 As String = String.Empty
+        Dim ssnNumberAreaBook As String = String.Empty
+        Dim ssnNumberAreaPage As String = String.Empty
+        Dim ssnNumberAreaLine As String = String.Empty
 
-        Dim ssnList1 As String = Nothing
-        Dim ssnList2 As String = Nothing
+        Dim ssnHistoryArea As String = Nothing
+        Dim ssnHistoryNumber As String = Nothing
 
 
         Try
@@ -1273,27 +1266,27 @@ Public Class clsListPage
                     ssnLastBookFind = DirectCast(Session.Contents(NAME_LAST_BOOK_FIND), String)
                     ssnLastPageFind = DirectCast(Session.Contents(NAME_LAST_PAGE_FIND), String)
 
-                    ssnNumberArea1 = DirectCast(Session.Contents(NAME_NUM_AREA_BOOK), String)
-                    ssnNumberArea2 = DirectCast(Session.Contents(NAME_NUM_AREA_PAGE), String)
+                    ssnNumberAreaBook = DirectCast(Session.Contents(NAME_NUM_AREA_BOOK), String)
+                    ssnNumberAreaPage = DirectCast(Session.Contents(NAME_NUM_AREA_PAGE), String)
 
                 Case 1
-                    ssnList1 = DirectCast(Session.Contents(NAME_HISTORY_AREA), String)
-                    ssnList2 = DirectCast(Session.Contents(NAME_HISTORY_NUMBER), String)
+                    ssnHistoryArea = DirectCast(Session.Contents(NAME_HISTORY_AREA), String)
+                    ssnHistoryNumber = DirectCast(Session.Contents(NAME_HISTORY_NUMBER), String)
 
                     ssnLastBookFind = DirectCast(Session.Contents(NAME_LAST_BOOK_FIND), String)
                     ssnLastPageFind = DirectCast(Session.Contents(NAME_LAST_PAGE_FIND), String)
                     ssnLastLineFind = DirectCast(Session.Contents(NAME_LAST_LINE_FIND), String)
 
-                    ssnNumberArea1 = DirectCast(Session.Contents(NAME_NUM_AREA_BOOK), String)
-                    ssnNumberArea2 = DirectCast(Session.Contents(NAME_NUM_AREA_PAGE), String)
-                    ssnNumberArea3 = DirectCast(Session.Contents(NAME_NUM_AREA_LINE), String)
+                    ssnNumberAreaBook = DirectCast(Session.Contents(NAME_NUM_AREA_BOOK), String)
+                    ssnNumberAreaPage = DirectCast(Session.Contents(NAME_NUM_AREA_PAGE), String)
+                    ssnNumberAreaLine = DirectCast(Session.Contents(NAME_NUM_AREA_LINE), String)
 
             End Select
         Catch ex As Exception
             'カウント情報がなくても進めるようにする
             ssnCount = Int32.MinValue
-            ssnList1 = Nothing
-            ssnList2 = Nothing
+            ssnHistoryArea = Nothing
+            ssnHistoryNumber = Nothing
         End Try
 
         'セッションをセットアップ
@@ -1320,20 +1313,20 @@ Public Class clsListPage
                 Session.Add(NAME_LAST_BOOK_FIND, ssnLastBookFind)
                 Session.Add(NAME_LAST_PAGE_FIND, ssnLastPageFind)
 
-                Session.Add(NAME_NUM_AREA_BOOK, ssnNumberArea1)
-                Session.Add(NAME_NUM_AREA_PAGE, ssnNumberArea2)
+                Session.Add(NAME_NUM_AREA_BOOK, ssnNumberAreaBook)
+                Session.Add(NAME_NUM_AREA_PAGE, ssnNumberAreaPage)
 
             Case 1
-                Session.Add(NAME_HISTORY_AREA, ssnList1)
-                Session.Add(NAME_HISTORY_NUMBER, ssnList2)
+                Session.Add(NAME_HISTORY_AREA, ssnHistoryArea)
+                Session.Add(NAME_HISTORY_NUMBER, ssnHistoryNumber)
 
                 Session.Add(NAME_LAST_BOOK_FIND, ssnLastBookFind)
                 Session.Add(NAME_LAST_PAGE_FIND, ssnLastPageFind)
                 Session.Add(NAME_LAST_LINE_FIND, ssnLastLineFind)
 
-                Session.Add(NAME_NUM_AREA_BOOK, ssnNumberArea1)
-                Session.Add(NAME_NUM_AREA_PAGE, ssnNumberArea2)
-                Session.Add(NAME_NUM_AREA_LINE, ssnNumberArea3)
+                Session.Add(NAME_NUM_AREA_BOOK, ssnNumberAreaBook)
+                Session.Add(NAME_NUM_AREA_PAGE, ssnNumberAreaPage)
+                Session.Add(NAME_NUM_AREA_LINE, ssnNumberAreaLine)
 
         End Select
 
@@ -1357,7 +1350,7 @@ Public Class clsListPage
             Dim strDataKeys() As String
             Dim strDataText(,) As String
             Dim strDataKey As String
-            Dim strDataText2 As String
+            Dim strDataTextName As String
 
             ' Keys left from an earlier, longer result are not removed. GetListSave reads only as
             ' many pages and records as the stored counts give, so they are never read.
@@ -1373,7 +1366,7 @@ Public Class clsListPage
 
                 For DataCount As Int32 = 0 To (dtlDataList.Count \ 2) - 1
                     strDataKey = strNameKey.Replace("{@Data}", DataCount.ToString)
-                    strDataText2 = strNameText.Replace("{@Data}", DataCount.ToString)
+                    strDataTextName = strNameText.Replace("{@Data}", DataCount.ToString)
                     '[0]Text配列[1]Key配列でのデータを保存
                     strDataKeys = CType(dtlDataList.Item(DataCount * 2 + 1), String())
                     For KeyCount As Int32 = 0 To strDataKeys.Length - 1
@@ -1383,7 +1376,7 @@ Public Class clsListPage
                     strDataText = CType(dtlDataList.Item(DataCount * 2), String(,))
                     For RowCount As Int32 = 0 To UBound(strDataText, 1)
                         For ColCount As Int32 = 0 To UBound(strDataText, 2)
-                            Session.Add(strDataText2.Replace("{@Row}", RowCount.ToString).Replace("{@Col}", ColCount.ToString), strDataText(RowCount, ColCount))
+                            Session.Add(strDataTextName.Replace("{@Row}", RowCount.ToString).Replace("{@Col}", ColCount.ToString), strDataText(RowCount, ColCount))
                         Next
                     Next
                 Next
@@ -1405,11 +1398,11 @@ Public Class clsListPage
         SetInputNumberAreaMessage = String.Empty
         Dim sessionName As String = String.Empty
         Select Case intKind
-            Case 1
+            Case enmTargetNumberKind.簿冊
                 sessionName = NAME_NUM_AREA_BOOK
-            Case 2
+            Case enmTargetNumberKind.頁
                 sessionName = NAME_NUM_AREA_PAGE
-            Case 3
+            Case enmTargetNumberKind.行
                 sessionName = NAME_NUM_AREA_LINE
         End Select
 
@@ -1419,10 +1412,10 @@ Public Class clsListPage
             strMessage = "投票区に0以上の値を<br />入力してください。"
         End If
         ' The book is required only when its box is visible and the kind is page or line.
-        If (String.IsNullOrEmpty(strMessage) And (mTxtBook.Visible) And (String.IsNullOrEmpty(strBook))) AndAlso (intKind >= 2) Then
+        If (String.IsNullOrEmpty(strMessage) And (mTxtBook.Visible) And (String.IsNullOrEmpty(strBook))) AndAlso (intKind >= enmTargetNumberKind.頁) Then
             strMessage = "簿冊に0以上の値を<br />入力してください。"
         End If
-        If (String.IsNullOrEmpty(strMessage) And (String.IsNullOrEmpty(strPage))) AndAlso (intKind >= 3) Then
+        If (String.IsNullOrEmpty(strMessage) And (String.IsNullOrEmpty(strPage))) AndAlso (intKind >= enmTargetNumberKind.行) Then
             strMessage = "頁に0以上の値を<br />入力してください。"
         End If
 
@@ -1446,11 +1439,11 @@ Public Class clsListPage
         If bolState Then
             Dim sqlTarget As String = String.Empty
             Select Case intKind
-                Case 1
+                Case enmTargetNumberKind.簿冊
                     sqlTarget = "CAST(d.[d_bo] AS Integer)"
-                Case 2
+                Case enmTargetNumberKind.頁
                     sqlTarget = "CAST(d.[d_pj] AS Integer)"
-                Case 3
+                Case enmTargetNumberKind.行
                     sqlTarget = "CAST(d.[d_gyo] AS Integer)"
             End Select
             Dim sqlSelect As String = "SELECT " & sqlTarget & "AS[Value] FROM E_SENDAI d "
@@ -1476,35 +1469,35 @@ Public Class clsListPage
         ' "1，3". strMessage is empty here because of the check above.
         If bolState Then
             '抽出時のみの設定
-            Dim numBeforeBook As Int32 = Int32.MinValue '直前の番号
-            Dim numNowBook As Int32 = Int32.MinValue     '現在参照中の番号
+            Dim numBeforeNumber As Int32 = Int32.MinValue '直前の番号
+            Dim numNowNumber As Int32 = Int32.MinValue     '現在参照中の番号
             Dim numNowIndex As Int32 = Int32.MinValue    '連続範囲の開始index
             For RowNum As Int32 = 0 To dltResult.Rows.Count - 1
                 ' DirectCast needs an Int32, which the CAST in the query supplies.
-                numNowBook = DirectCast(dltResult.Rows(RowNum).Item("Value"), Int32)
-                If numNowBook > numBeforeBook + 1 Then
+                numNowNumber = DirectCast(dltResult.Rows(RowNum).Item("Value"), Int32)
+                If numNowNumber > numBeforeNumber + 1 Then
                     If (numNowIndex >= 0) AndAlso ((RowNum - numNowIndex) > 1) Then
-                        strMessage &= "～" & numBeforeBook.ToString
+                        strMessage &= "～" & numBeforeNumber.ToString
                     End If
                     If strMessage.Length > 0 Then
                         strMessage &= "，"
                     End If
-                    strMessage &= numNowBook.ToString
+                    strMessage &= numNowNumber.ToString
                     numNowIndex = RowNum
                 ElseIf RowNum = dltResult.Rows.Count - 1 Then
-                    strMessage &= "～" & numNowBook.ToString
+                    strMessage &= "～" & numNowNumber.ToString
                 End If
-                numBeforeBook = numNowBook
+                numBeforeNumber = numNowNumber
             Next
 
             If strMessage.Length > 0 Then
                 '抽出後更新
                 Select Case intKind
-                    Case 1
+                    Case enmTargetNumberKind.簿冊
                         mLblInputNumberArea.Text = strMessage & "簿冊まで"
-                    Case 2
+                    Case enmTargetNumberKind.頁
                         mLblInputNumberArea.Text = strMessage & "頁まで"
-                    Case 3
+                    Case enmTargetNumberKind.行
                         mLblInputNumberArea.Text = strMessage & "行まで"
                 End Select
             Else
@@ -1751,7 +1744,7 @@ Public Class clsListPage
 
                             ' This Tag on the template data cell is what selects the content of
                             ' every copied cell.
-                            .Tag = CType(layItem, enmListItem)
+                            .Tag = layItem
 
                             Dim lblText As New LabelCellType
                             lblText.AllowWrap = False
@@ -1876,8 +1869,7 @@ Public Class clsListPage
                     Next
                     ColSheet = Nothing
 
-                    Dim SpanData As ISheetSpanModel = .ColumnHeaderSpanModel
-                    SpanData.Add(intPlaceRowStart, intPlaceColStart, itmHaveRow.Length, 1)
+                    .ColumnHeaderSpanModel.Add(intPlaceRowStart, intPlaceColStart, itmHaveRow.Length, 1)
 
                     ' Each template row gets its own part tag, so every row of a record shows one
                     ' part of the number.
@@ -1961,10 +1953,9 @@ Public Class clsListPage
     ''' The two factors are reciprocals. The size is cut only when the text is wider than the column
     ''' minus 10.
     ''' </summary>
-    Private Function SetListLayout_SetFitFont(ByVal decSize As Decimal, ByVal intWidth As Int32, ByVal intLength As Double) As FontUnit
+    Private Function SetListLayout_SetFitFont(ByVal decSize As Decimal, ByVal intWidth As Int32, ByVal dblNumChars As Double) As FontUnit
         Dim dblStandardFontSize As Double = Convert.ToDouble(decSize)
         Try
-            Dim dblNumChars As Double = CType(intLength, Double)
             Dim dblWidth As Double = CType(intWidth, Double) - 10
             If (dblNumChars * dblStandardFontSize * 1.3333333333333333) > dblWidth Then
                 dblStandardFontSize = dblWidth / dblNumChars * 0.75
@@ -2056,19 +2047,19 @@ Public Class clsListPage
             Next
 
             Dim placeKey As Int32 = 0
-            If intIndex = 0 Then
+            If intIndex = TABLE_AREA_町丁目 Then
                 placeKey = mPlaceCodeTown
             Else
                 placeKey = mPlaceCodeWard
             End If
 
-            For PageCount As Int32 = 0 To pTable.Rows.Count - 1
-                intRow = PageCount Mod 20
-                intColum = PageCount \ 20
+            For DataNum As Int32 = 0 To pTable.Rows.Count - 1
+                intRow = DataNum Mod 20
+                intColum = DataNum \ 20
 
                 '下記は、Select listを設定する部分
-                .Cells(intRow, intColum * 2 + 0).Text = Me.GetCodeValueSetting(pTable.Rows(PageCount)("Value").ToString, placeKey)
-                .Cells(intRow, intColum * 2 + 1).Text = pTable.Rows(PageCount)("Text").ToString
+                .Cells(intRow, intColum * 2 + 0).Text = Me.GetCodeValueSetting(pTable.Rows(DataNum)("Value").ToString, placeKey)
+                .Cells(intRow, intColum * 2 + 1).Text = pTable.Rows(DataNum)("Text").ToString
             Next
 
         End With
@@ -2705,14 +2696,14 @@ Public Class clsListPage
             IndexDVI = dvwTown.Find(dtrRow("町丁目コード"))
             If IndexDVI >= 0 Then dtrRow("町丁目") = dtlTown.Rows(IndexDVI)("Text")
 
-            IndexDVI = dvwTrans(0).Find(dtrRow("性別コード"))
-            If IndexDVI >= 0 Then dtrRow("性別") = dtlTrans(0).Rows(IndexDVI)("Text")
+            IndexDVI = dvwTrans(TABLE_TRANS_性別).Find(dtrRow("性別コード"))
+            If IndexDVI >= 0 Then dtrRow("性別") = dtlTrans(TABLE_TRANS_性別).Rows(IndexDVI)("Text")
 
-            IndexDVI = dvwTrans(1).Find(dtrRow("続柄コード"))
-            If IndexDVI >= 0 Then dtrRow("続柄") = dtlTrans(1).Rows(IndexDVI)("Text")
+            IndexDVI = dvwTrans(TABLE_TRANS_続柄).Find(dtrRow("続柄コード"))
+            If IndexDVI >= 0 Then dtrRow("続柄") = dtlTrans(TABLE_TRANS_続柄).Rows(IndexDVI)("Text")
 
-            IndexDVI = dvwTrans(2).Find(dtrRow("属性コード"))
-            If IndexDVI >= 0 Then dtrRow("属性") = dtlTrans(2).Rows(IndexDVI)("Text")
+            IndexDVI = dvwTrans(TABLE_TRANS_属性).Find(dtrRow("属性コード"))
+            If IndexDVI >= 0 Then dtrRow("属性") = dtlTrans(TABLE_TRANS_属性).Rows(IndexDVI)("Text")
         Catch ex As Exception
 
         End Try
@@ -2748,21 +2739,21 @@ Public Class clsListPage
         If Not bolEmpty Then
             '検索時刻
             Try
-                strGetValue(0) = CDate(dtrRow("閲覧日時")).ToString("HHmmss", FormatGG)
+                strGetValue(TAG_INDEX_閲覧時刻) = CDate(dtrRow("閲覧日時")).ToString("HHmmss", FormatGG)
             Catch ex As Exception
-                strGetValue(0) = DateTime.Now.ToString("HHmmss", FormatGG)
+                strGetValue(TAG_INDEX_閲覧時刻) = DateTime.Now.ToString("HHmmss", FormatGG)
             End Try
             '台帳番号
-            strGetValue(1) = dtrRow("台帳番号").ToString
+            strGetValue(TAG_INDEX_台帳番号) = dtrRow("台帳番号").ToString
         End If
         '投票区
-        strGetValue(2) = dtrRow("投票区").ToString
+        strGetValue(TAG_INDEX_投票区) = dtrRow("投票区").ToString
         '簿冊番号
-        strGetValue(3) = dtrRow("簿冊番号").ToString
+        strGetValue(TAG_INDEX_簿冊番号) = dtrRow("簿冊番号").ToString
         '頁番号
-        strGetValue(4) = dtrRow("頁番号").ToString
+        strGetValue(TAG_INDEX_頁番号) = dtrRow("頁番号").ToString
         '行番号
-        If Not bolEmpty Then strGetValue(5) = dtrRow("行番号").ToString
+        If Not bolEmpty Then strGetValue(TAG_INDEX_行番号) = dtrRow("行番号").ToString
 
         If Not bolEmpty Then
 
@@ -3109,17 +3100,17 @@ Public Class clsListPage
             bolState = (ShowSampleList.Length = 0)
         End If
 
-        Dim DefaultLogIo As Boolean
-        Dim DefaultBookNumber As Int32
-        Dim DefaultCodeFlag As String
+        Dim bolOnlyFlagShow As Boolean
+        Dim dmpMaxPage As Int32
+        Dim dmpDirListLog As String
         If bolState Then
             '閲覧日時表示スタイルを取得
-            DefaultLogIo = False
-            DefaultBookNumber = Int32.MinValue
-            DefaultCodeFlag = Nothing
+            bolOnlyFlagShow = False
+            dmpMaxPage = Int32.MinValue
+            dmpDirListLog = Nothing
             ' With bolOnlyFlagShow False, every setting is read. Only mDateStyle is kept, and the
             ' other outputs go into throwaway locals.
-            GetSettingDetailed(dbConnection, DefaultLogIo, ShowSampleList, DefaultBookNumber, DefaultCodeFlag, mDateStyle)
+            GetSettingDetailed(dbConnection, bolOnlyFlagShow, ShowSampleList, dmpMaxPage, dmpDirListLog, mDateStyle)
             bolState = (ShowSampleList.Length = 0)
         End If
 
@@ -3214,15 +3205,15 @@ Public Class clsListPage
             ' Ages in the preview are counted from now.
             mEntryDay = datNow
 
-            For TransNum As Int32 = 0 To 1
-                tblArea = Me.GetTableArea(dbConnection, TransNum, Nothing)
+            For AreaNum As Int32 = TABLE_AREA_町丁目 To TABLE_AREA_投票区
+                tblArea = Me.GetTableArea(dbConnection, AreaNum, Nothing)
                 If Not tblArea Is Nothing Then
                     If tblArea.Rows.Count > 0 Then
                         Dim strdebPad As StringBuilder = New StringBuilder
                         ' Fills the sample code with as many zeros as the last area code has
                         ' characters: "0123" gives "0000".
                         strLayPlace = strdebPad.Append("0"c, tblArea.Rows(tblArea.Rows.Count - 1).Item("Value").ToString.Trim.Length).ToString
-                        If TransNum = 0 Then
+                        If AreaNum = TABLE_AREA_町丁目 Then
                             datSample("町丁目コード") = strLayPlace
                         Else
                             datSample("投票区") = strLayPlace
@@ -3245,55 +3236,54 @@ Public Class clsListPage
             '異動事由テーブルを取得
             Dim dltChanges As DataTable = GetTableChanges(dbConnection, ShowSampleList)
 
-            Dim BookNum As Int32
             Dim intChangeCode As Int32
 
             datRow = tblLayout.NewRow
             For DatNum As Int32 = 0 To intDataCount - 1
                 '共通行情報から、不変値を設定
-                For BookNum = 0 To tblLayout.Columns.Count - 1
-                    datRow.Item(BookNum) = datSample.Item(BookNum)
+                For ColNum As Int32 = 0 To tblLayout.Columns.Count - 1
+                    datRow.Item(ColNum) = datSample.Item(ColNum)
                 Next
 
                 '変化項目の設定
-                BookNum = rndSample.Next(20, 100)
+                Dim intAgeYears As Int32 = rndSample.Next(20, 100)
                 ' Birth years fall 20 to 99 years back, since Random.Next excludes its upper
                 ' bound.
-                datRow("生年月日") = (datNow.Year - BookNum).ToString("0000") & "0101"
+                datRow("生年月日") = (datNow.Year - intAgeYears).ToString("0000") & "0101"
 
-                For sexNum As Int32 = 0 To dtlTrans.Length - 1
-                    If (Not dtlTrans(sexNum) Is Nothing) AndAlso (dtlTrans(sexNum).Rows.Count > 0) Then
+                For TransNum As Int32 = 0 To dtlTrans.Length - 1
+                    If (Not dtlTrans(TransNum) Is Nothing) AndAlso (dtlTrans(TransNum).Rows.Count > 0) Then
                         ' Cycles through each lookup table so the samples show every value in
                         ' turn.
-                        If indexItem(sexNum) >= dtlTrans(sexNum).Rows.Count Then
-                            indexItem(sexNum) = 0
+                        If indexItem(TransNum) >= dtlTrans(TransNum).Rows.Count Then
+                            indexItem(TransNum) = 0
                         End If
 
-                        Select Case sexNum
-                            Case 0
-                                datRow("性別") = dtlTrans(sexNum).Rows(indexItem(sexNum)).Item("Text").ToString
+                        Select Case TransNum
+                            Case TABLE_TRANS_性別
+                                datRow("性別") = dtlTrans(TransNum).Rows(indexItem(TransNum)).Item("Text").ToString
 
-                            Case 1
-                                datRow("続柄コード") = dtlTrans(sexNum).Rows(indexItem(sexNum)).Item("Value").ToString
-                                datRow("続柄") = dtlTrans(sexNum).Rows(indexItem(sexNum)).Item("Text").ToString
+                            Case TABLE_TRANS_続柄
+                                datRow("続柄コード") = dtlTrans(TransNum).Rows(indexItem(TransNum)).Item("Value").ToString
+                                datRow("続柄") = dtlTrans(TransNum).Rows(indexItem(TransNum)).Item("Text").ToString
 
-                            Case 2
-                                datRow("属性") = dtlTrans(sexNum).Rows(indexItem(sexNum)).Item("Text").ToString
+                            Case TABLE_TRANS_属性
+                                datRow("属性") = dtlTrans(TransNum).Rows(indexItem(TransNum)).Item("Text").ToString
 
                         End Select
 
-                        indexItem(sexNum) += 1
+                        indexItem(TransNum) += 1
                     End If
                 Next
 
                 ' Every even record gets a move-out: code 12 when DatNum mod 4 is 0, otherwise 13.
                 ' The move-out is added only if the change table has that code.
                 If ((DatNum Mod 2) = 0) AndAlso (Not dltChanges Is Nothing) Then
-                    Dim sifChange As Int32 = (DatNum Mod 4)
-                    If sifChange = 0 Then
-                        BookNum = 12
+                    Dim intMoveOutCode As Int32
+                    If (DatNum Mod 4) = 0 Then
+                        intMoveOutCode = CODE_CHANGES_県外転出
                     Else
-                        BookNum = 13
+                        intMoveOutCode = CODE_CHANGES_県内転出
                     End If
 
                     For ChangeNum As Int32 = 0 To dltChanges.Rows.Count - 1
@@ -3301,12 +3291,12 @@ Public Class clsListPage
                         strLayPlace = dltChanges.Rows.Item(ChangeNum).Item("Value").ToString
 
                         If TryIntegerParse(strLayPlace, drvFormat, intChangeCode) Then
-                            If intChangeCode = BookNum Then
+                            If intChangeCode = intMoveOutCode Then
                                 datRow("転出異動事由") = dltChanges.Rows.Item(ChangeNum).Item("Value").ToString
                                 datRow("転出異動日") = datNow.AddDays(0 - rndSample.Next(15, 90)).ToString("yyyyMMdd", drvFormat)
                                 datRow("異動先自治体コード") = "00000"
 
-                                Select Case BookNum
+                                Select Case intMoveOutCode
                                     Case CODE_CHANGES_県外転出
                                         datRow("異動先住所1") = "□□県□□市□□□町□□番□□号"
                                         datRow("異動先住所2") = "□□□□□□"
@@ -3340,11 +3330,11 @@ Public Class clsListPage
             tblLayout = Nothing
 
             '変換テーブルをクリア
-            For AreaNum1 As Int32 = 0 To dtlTrans.Length - 1
-                If Not dtlTrans(AreaNum1) Is Nothing Then
-                    dtlTrans(AreaNum1).Clear()
-                    dtlTrans(AreaNum1).Dispose()
-                    dtlTrans(AreaNum1) = Nothing
+            For TransNum As Int32 = 0 To dtlTrans.Length - 1
+                If Not dtlTrans(TransNum) Is Nothing Then
+                    dtlTrans(TransNum).Clear()
+                    dtlTrans(TransNum).Dispose()
+                    dtlTrans(TransNum) = Nothing
                 End If
             Next
             dtlTrans = Nothing
@@ -3393,54 +3383,52 @@ Public Class clsListPage
 
         Dim strViewTime As String = datView.ToString("HHmmss", GetFormatGG())
         With mList.ActiveSheetView
-            Dim hasSpan As Boolean
+            Dim hasRoom As Boolean
             Dim RowNum As Int32
             Dim ColNum As Int32
             Dim SameNum As Int32
             Dim strView(,) As String
             Dim strValue() As String
-            Dim rowDate As Int32
+            Dim NewRowNum As Int32
             Dim spModel As ISheetSpanModel
             Dim SpanRange As CellRange
             Dim SumRows As Int32
-            Dim Cell As FarPoint.Web.Spread.Cell
 
             For ListNum As Int32 = 0 To pDataSave.Count - 1 Step 2
                 '表示項目設定
-                hasSpan = True
                 ' Data rows are the sheet rows after the template rows, and they must stay within
                 ' PageSize.
-                hasSpan = ((.Rows.Count - .ColumnHeader.Rows.Count) < .PageSize)
+                hasRoom = ((.Rows.Count - .ColumnHeader.Rows.Count) < .PageSize)
 
-                If Not hasSpan Then Exit For
+                If Not hasRoom Then Exit For
 
                 strView = CType(pDataSave(ListNum), String(,))
 
                 '新しいRow数情報の設定
                 spModel = .SpanModel
                 For HeadRow As Int32 = 0 To .ColumnHeader.RowCount - 1
-                    rowDate = .RowCount
+                    NewRowNum = .RowCount
                     ' Each template row gives one row of the block, with the same height, cell
                     ' type, item tag, font and alignment.
                     .RowCount += 1
-                    .Rows.Item(rowDate).Height = .Rows.Item(HeadRow).Height
-                    .Rows.Item(rowDate).Tag = Nothing
+                    .Rows.Item(NewRowNum).Height = .Rows.Item(HeadRow).Height
+                    .Rows.Item(NewRowNum).Tag = Nothing
                     For ColNum = 0 To .ColumnCount - 1
-                        .Cells(rowDate, ColNum).Text = String.Empty
-                        .Cells(rowDate, ColNum).CellType = .Cells(HeadRow, ColNum).CellType
-                        .Cells(rowDate, ColNum).Tag = .Cells(HeadRow, ColNum).Tag
-                        .Cells(rowDate, ColNum).Font = .Cells(HeadRow, ColNum).Font
-                        .Cells(rowDate, ColNum).HorizontalAlign = .Cells(HeadRow, ColNum).HorizontalAlign
-                        .Cells(rowDate, ColNum).Border.BorderStyle = BorderStyle.NotSet
+                        .Cells(NewRowNum, ColNum).Text = String.Empty
+                        .Cells(NewRowNum, ColNum).CellType = .Cells(HeadRow, ColNum).CellType
+                        .Cells(NewRowNum, ColNum).Tag = .Cells(HeadRow, ColNum).Tag
+                        .Cells(NewRowNum, ColNum).Font = .Cells(HeadRow, ColNum).Font
+                        .Cells(NewRowNum, ColNum).HorizontalAlign = .Cells(HeadRow, ColNum).HorizontalAlign
+                        .Cells(NewRowNum, ColNum).Border.BorderStyle = BorderStyle.NotSet
                     Next
 
                     For ColNum = 0 To .ColumnCount - 1
                         ' ファイル インポートされたデータは値ベースにはなりません。
                         ' そのため Excel エクスポートを行う場合は、データを値ベースで設定する必要があります。
-                        .Cells(rowDate, ColNum).Note = strView(HeadRow, ColNum)
+                        .Cells(NewRowNum, ColNum).Note = strView(HeadRow, ColNum)
                         ' Note and Value both hold the text. Value feeds export, and Note keeps
                         ' the text kept with the cell.
-                        .Cells(rowDate, ColNum).Value = .Cells(rowDate, ColNum).Note
+                        .Cells(NewRowNum, ColNum).Value = .Cells(NewRowNum, ColNum).Note
                     Next
 
                     If HeadRow = 0 Then
@@ -3450,8 +3438,8 @@ Public Class clsListPage
                         ' time here also changes the saved record, and SaveListSave later saves
                         ' the updated time. An empty time marks a placeholder record and is left
                         ' empty.
-                        If (Not strValue(0) Is Nothing) AndAlso (strValue(0).Length > 0) Then strValue(0) = strViewTime
-                        .Rows.Item(rowDate).Tag = CType(pDataSave(ListNum + 1), String())
+                        If (Not strValue(TAG_INDEX_閲覧時刻) Is Nothing) AndAlso (strValue(TAG_INDEX_閲覧時刻).Length > 0) Then strValue(TAG_INDEX_閲覧時刻) = strViewTime
+                        .Rows.Item(NewRowNum).Tag = CType(pDataSave(ListNum + 1), String())
 
                     End If
 
@@ -3469,7 +3457,6 @@ Public Class clsListPage
                         If Not SpanRange Is Nothing Then
                             spModel.Add(SumRows, ColNum, SpanRange.RowCount, SpanRange.ColumnCount)
 
-                            Cell = .Cells(SumRows, ColNum)
                             For RowNum = SumRows To SumRows + SpanRange.RowCount - 1
                                 For SameNum = ColNum To ColNum + SpanRange.ColumnCount - 1
                                     With .Cells(RowNum, SameNum).Border
