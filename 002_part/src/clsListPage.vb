@@ -767,10 +767,10 @@ Public Class clsListPage
         pFileDir = Nothing
         Dim Code As Int32
 
-        Dim drvFormat As Globalization.DateTimeFormatInfo = GetFormatGG()
+        Dim dtfFormatGG As Globalization.DateTimeFormatInfo = GetFormatGG()
         For CodeNum As Int32 = 0 To TableKey.Rows.Count - 1
             If Not IsDBNull(TableKey.Rows(CodeNum).Item("Value")) Then
-                If TryIntegerParse(TableKey.Rows(CodeNum)("Code").ToString, drvFormat, Code) Then
+                If TryIntegerParse(TableKey.Rows(CodeNum)("Code").ToString, dtfFormatGG, Code) Then
                     Select Case Code
                         Case 43
                             pFileDir = TableKey.Rows(CodeNum).Item("Value").ToString
@@ -1024,7 +1024,7 @@ Public Class clsListPage
         Dim TableKey As DataTable = Me.GetTableSetting(sqlConnection, pErrMsg)
 
         If Not TableKey Is Nothing Then
-            Dim drvFormat As Globalization.DateTimeFormatInfo = GetFormatGG()
+            Dim dtfFormatGG As Globalization.DateTimeFormatInfo = GetFormatGG()
 
             Dim KeyView As New DataView(TableKey)
             Dim KeyFind As Int32
@@ -1041,22 +1041,22 @@ Public Class clsListPage
             KeyFind = KeyView.Find(1S)
             If KeyFind >= 0 Then
                 KeyValue = TableKey.Rows(KeyFind).Item("Value").ToString
-                TryIntegerParse(KeyValue, drvFormat, intFlagShow(FLAG_SHOW_INDEX_DV該当))
+                TryIntegerParse(KeyValue, dtfFormatGG, intFlagShow(FLAG_SHOW_INDEX_DV該当))
             End If
             KeyFind = KeyView.Find(2S)
             If KeyFind >= 0 Then
                 KeyValue = TableKey.Rows(KeyFind).Item("Value").ToString
-                TryIntegerParse(KeyValue, drvFormat, intFlagShow(FLAG_SHOW_INDEX_十一条該当))
+                TryIntegerParse(KeyValue, dtfFormatGG, intFlagShow(FLAG_SHOW_INDEX_十一条該当))
             End If
             KeyFind = KeyView.Find(3S)
             If KeyFind >= 0 Then
                 KeyValue = TableKey.Rows(KeyFind).Item("Value").ToString
-                TryIntegerParse(KeyValue, drvFormat, intFlagShow(FLAG_SHOW_INDEX_抹消者該当))
+                TryIntegerParse(KeyValue, dtfFormatGG, intFlagShow(FLAG_SHOW_INDEX_抹消者該当))
             End If
             KeyFind = KeyView.Find(4S)
             If KeyFind >= 0 Then
                 KeyValue = TableKey.Rows(KeyFind).Item("Value").ToString
-                TryIntegerParse(KeyValue, drvFormat, intFlagShow(FLAG_SHOW_INDEX_転出者該当))
+                TryIntegerParse(KeyValue, dtfFormatGG, intFlagShow(FLAG_SHOW_INDEX_転出者該当))
             End If
 
             If Not bolOnlyFlagShow Then
@@ -1065,7 +1065,7 @@ Public Class clsListPage
                 KeyFind = KeyView.Find(11S)
                 If KeyFind >= 0 Then
                     KeyValue = TableKey.Rows(KeyFind).Item("Value").ToString
-                    TryIntegerParse(KeyValue, drvFormat, pMaxPage)
+                    TryIntegerParse(KeyValue, dtfFormatGG, pMaxPage)
                 End If
 
                 '閲覧ログ出力先設定
@@ -1083,7 +1083,7 @@ Public Class clsListPage
                 If KeyFind >= 0 Then
                     If Not IsDBNull(TableKey.Rows(KeyFind).Item("Value")) Then
                         KeyValue = TableKey.Rows(KeyFind).Item("Value").ToString
-                        TryIntegerParse(KeyValue, drvFormat, pDateStyle)
+                        TryIntegerParse(KeyValue, dtfFormatGG, pDateStyle)
                     End If
                 End If
 
@@ -1093,7 +1093,7 @@ Public Class clsListPage
                 If KeyFind >= 0 Then
                     If Not IsDBNull(TableKey.Rows(KeyFind).Item("Value")) Then
                         KeyValue = TableKey.Rows(KeyFind).Item("Value").ToString
-                        TryIntegerParse(KeyValue, drvFormat, pUseBookNumber)
+                        TryIntegerParse(KeyValue, dtfFormatGG, pUseBookNumber)
                     End If
                 End If
 
@@ -1103,7 +1103,7 @@ Public Class clsListPage
                 If KeyFind >= 0 Then
                     If Not IsDBNull(TableKey.Rows(KeyFind).Item("Value")) Then
                         KeyValue = TableKey.Rows(KeyFind).Item("Value").ToString
-                        TryIntegerParse(KeyValue, drvFormat, pUseTownCode)
+                        TryIntegerParse(KeyValue, dtfFormatGG, pUseTownCode)
                     End If
                 End If
 
@@ -1113,7 +1113,7 @@ Public Class clsListPage
                 If KeyFind >= 0 Then
                     If Not IsDBNull(TableKey.Rows(KeyFind).Item("Value")) Then
                         KeyValue = TableKey.Rows(KeyFind).Item("Value").ToString
-                        TryIntegerParse(KeyValue, drvFormat, pUseAddCodeEda)
+                        TryIntegerParse(KeyValue, dtfFormatGG, pUseAddCodeEda)
                     End If
                 End If
             End If
@@ -1761,22 +1761,22 @@ Public Class clsListPage
                 ' its first row and a bottom border on its last. With 3 rows, row 0 gets the top
                 ' border and row 2 the bottom border. A single-row layout gets both.
                 .AlternatingRows.Count = .ColumnHeader.RowCount
-                For LayoutNum1 As Int32 = 0 To .AlternatingRows.Count - 1
-                    If LayoutNum1 = 0 Or .ColumnHeader.RowCount = 1 Then
-                        With .AlternatingRows.Item(LayoutNum1).Border
+                For AltRowNum As Int32 = 0 To .AlternatingRows.Count - 1
+                    If AltRowNum = 0 Or .ColumnHeader.RowCount = 1 Then
+                        With .AlternatingRows.Item(AltRowNum).Border
                             .BorderStyleTop = BorderStyle.Solid
                             .BorderSizeTop = 1
                             .BorderColorTop = Drawing.Color.Black
                         End With
                     End If
-                    If (LayoutNum1 = (.AlternatingRows.Count - 1)) Or (.ColumnHeader.RowCount = 1) Then
-                        With .AlternatingRows.Item(LayoutNum1).Border
+                    If (AltRowNum = (.AlternatingRows.Count - 1)) Or (.ColumnHeader.RowCount = 1) Then
+                        With .AlternatingRows.Item(AltRowNum).Border
                             .BorderStyleBottom = BorderStyle.Solid
                             .BorderSizeBottom = 1
                             .BorderColorBottom = Drawing.Color.Black
                         End With
                     End If
-                    With .AlternatingRows.Item(LayoutNum1).Border
+                    With .AlternatingRows.Item(AltRowNum).Border
                         .BorderStyleLeft = BorderStyle.Solid
                         .BorderSizeLeft = 1
                         .BorderColorLeft = Drawing.Color.Black
@@ -1784,7 +1784,7 @@ Public Class clsListPage
                         .BorderSizeRight = 1
                         .BorderColorRight = Drawing.Color.Black
                     End With
-                    With .AlternatingRows.Item(LayoutNum1)
+                    With .AlternatingRows.Item(AltRowNum)
                         .Locked = True
                         .VerticalAlign = VerticalAlign.Middle
                     End With
@@ -2211,7 +2211,7 @@ Public Class clsListPage
             mListPage = 0
             mListDataCount = 0
 
-            For bookNum As Int32 = 0 To intEntries.Length - 1
+            For entryNum As Int32 = 0 To intEntries.Length - 1
                 strWhereAdd = String.Empty
                 tblChangesBooks = Nothing
                 tblCount = Nothing
@@ -2222,7 +2222,7 @@ Public Class clsListPage
 
                 If bolState Then
                     'イベント都度の台帳設定、セッション設定
-                    strErrorMsg = Me.ChangeUseDB(intEntries(bookNum), dbConnection)
+                    strErrorMsg = Me.ChangeUseDB(intEntries(entryNum), dbConnection)
                     bolState = (strErrorMsg.Length = 0)
                 End If
                 If bolState Then
@@ -2337,7 +2337,7 @@ Public Class clsListPage
 
                 If bolState Then
                     'データ取得
-                    tblCount = Me.GetTable(Me.ShowList_GetListSql(strWhereAdd, intEntries(bookNum)), dbConnection, strErrorMsg)
+                    tblCount = Me.GetTable(Me.ShowList_GetListSql(strWhereAdd, intEntries(entryNum)), dbConnection, strErrorMsg)
 
                     bolState = (Not tblCount Is Nothing)
                 End If
@@ -2515,7 +2515,7 @@ Public Class clsListPage
         Dim numNowBreakLoop As Int32
         Dim bolGetCard As Boolean
 
-        Dim bolGetDataCount As Int32
+        Dim numRemainCount As Int32
         Dim bolContinues() As Boolean
         Dim intFlags() As Int32
 
@@ -2557,9 +2557,9 @@ Public Class clsListPage
             If intCount(1) < 0 Then intCount(1) = 0
         End If
 
-        bolGetDataCount = dltData.Rows.Count
+        numRemainCount = dltData.Rows.Count
         numNowDataIndex = 0
-        ReDim bolContinues(bolGetDataCount - 1)
+        ReDim bolContinues(numRemainCount - 1)
         For RowNum As Int32 = 0 To bolContinues.Length - 1
             bolContinues(RowNum) = False
         Next
@@ -2587,7 +2587,7 @@ Public Class clsListPage
 
         ' A sampling count larger than the rows available would keep the loop waiting for rows
         ' that do not exist.
-        If intCount(0) > bolGetDataCount Then intCount(0) = bolGetDataCount
+        If intCount(0) > numRemainCount Then intCount(0) = numRemainCount
         ' The position starts one interval before the start, so the first step in the loop lands
         ' on it. With a start index of 4 and an interval of 3, this gives 1, and then 4.
         numNowBreakLoop = intCount(1) - intCount(2)
@@ -2597,8 +2597,8 @@ Public Class clsListPage
 
         bolGetCard = True
         ' Stops when enough rows have been shown, when every candidate has been used
-        ' (bolGetDataCount drops as hidden rows are consumed), or when the record limit is hit.
-        Do While (numNowDataIndex < bolGetDataCount) And (numNowDataIndex < intCount(0)) And bolGetCard
+        ' (numRemainCount drops as hidden rows are consumed), or when the record limit is hit.
+        Do While (numNowDataIndex < numRemainCount) And (numNowDataIndex < intCount(0)) And bolGetCard
             numNowBreakLoop += intCount(2)
             ' Wraps the stepped position back into the table. With 10 rows, position 13 becomes 3.
             Do While numNowBreakLoop >= dltData.Rows.Count
@@ -2621,7 +2621,7 @@ Public Class clsListPage
 
                 If bolGetCard Then
                     bolContinues(numNowGetIndex) = True                  '処理済を設定
-                    bolGetDataCount -= 1                                 '対象数減少
+                    numRemainCount -= 1                                 '対象数減少
                     '空行はその位置で1件とする（次の表示データは次の歩進で）
                     If intFlags(numNowGetIndex) = FLAG_VIEW_EMPTY Then Continue Do
                 End If
@@ -3122,8 +3122,8 @@ Public Class clsListPage
 
             '作成日時情報初期化
             Dim datNow As DateTime = DateTime.Now
-            Dim drvFormat As Globalization.DateTimeFormatInfo = GetFormatGG()
-            Dim drvShow As Globalization.DateTimeFormatInfo = GetFormatJP()
+            Dim dtfFormatGG As Globalization.DateTimeFormatInfo = GetFormatGG()
+            Dim dtfFormatJP As Globalization.DateTimeFormatInfo = GetFormatJP()
             Dim rndSample As New Random
             Dim datRow As DataRow
             Dim datSample As DataRow
@@ -3290,10 +3290,10 @@ Public Class clsListPage
                         intChangeCode = 0
                         strLayPlace = dltChanges.Rows.Item(ChangeNum).Item("Value").ToString
 
-                        If TryIntegerParse(strLayPlace, drvFormat, intChangeCode) Then
+                        If TryIntegerParse(strLayPlace, dtfFormatGG, intChangeCode) Then
                             If intChangeCode = intMoveOutCode Then
                                 datRow("転出異動事由") = dltChanges.Rows.Item(ChangeNum).Item("Value").ToString
-                                datRow("転出異動日") = datNow.AddDays(0 - rndSample.Next(15, 90)).ToString("yyyyMMdd", drvFormat)
+                                datRow("転出異動日") = datNow.AddDays(0 - rndSample.Next(15, 90)).ToString("yyyyMMdd", dtfFormatGG)
                                 datRow("異動先自治体コード") = "00000"
 
                                 Select Case intMoveOutCode
@@ -3316,7 +3316,7 @@ Public Class clsListPage
                 End If
 
                 ' Passing Nothing for the marks keeps the preview's birth dates unmarked.
-                Me.ShowList_SetList_SaveDataRow(datRow, Nothing, dltChanges, drvShow, drvFormat)
+                Me.ShowList_SetList_SaveDataRow(datRow, Nothing, dltChanges, dtfFormatJP, dtfFormatGG)
 
             Next
 
