@@ -123,7 +123,7 @@ Public Class sampling
     '''</summary>
     Protected ReadOnly Property ApplicationInstance() As Global.System.Web.HttpApplication
         Get
-            Return CType(Me.Context.ApplicationInstance, Global.System.Web.HttpApplication)
+            Return Me.Context.ApplicationInstance
         End Get
     End Property
 
@@ -240,20 +240,20 @@ Public Class sampling
 
             Dim intFlagShow() As Integer
             If blnNext Then
-                Dim intFlagKey As Integer = 1
-                Dim intFlagEda As Integer = 1
-                Dim intShowState As Integer = Integer.MinValue
-                intFlagShow = Me.GetFlagShowAndUseKey(cnnConnect, strErrorNoDB, intShowState, intFlagKey, intFlagEda)
+                Dim intUseTownCode As Integer = 1
+                Dim intUseAddCodeEda As Integer = 1
+                Dim intUseBookNumber As Integer = Integer.MinValue
+                intFlagShow = Me.GetFlagShowAndUseKey(cnnConnect, strErrorNoDB, intUseBookNumber, intUseTownCode, intUseAddCodeEda)
                 blnNext = intFlagShow IsNot Nothing
                 If blnNext Then
                     ' If the flag is not 1, the moved-out exclusion cannot be turned off: the box
                     ' is disabled and forced on. The flag is kept in ViewState so
                     ' ChangeControlsEnabled can restore this after re-enabling the form.
-                    Me.chkOtherSkipMoved.Enabled = (intFlagShow(3) = 1)
+                    Me.chkOtherSkipMoved.Enabled = (intFlagShow(FLAG_SHOW_INDEX_転出者該当) = FLAG_VIEW_DISPLAY)
                     Me.chkOtherSkipMoved.Checked = Not Me.chkOtherSkipMoved.Enabled
-                    Me.ViewState.Add("S_SHOW_FLAG_MOVE", intFlagShow(3))
+                    Me.ViewState.Add("S_SHOW_FLAG_MOVE", intFlagShow(FLAG_SHOW_INDEX_転出者該当))
                 End If
-                If intFlagKey <> 1 Then
+                If intUseTownCode <> 1 Then
                     Me.btnSelectTown.Enabled = False
                     Me.btnSelectTown.CssClass &= "DE"
                     Me.txtInputTown.ReadOnly = True
@@ -261,7 +261,7 @@ Public Class sampling
                 End If
                 ' The DE suffix on btnInputEda is what ChangeControlsEnabled checks to keep it
                 ' disabled after the base class re-enables every control.
-                If intFlagEda <> 1 Then
+                If intUseAddCodeEda <> 1 Then
                     Me.btnInputEda.Enabled = False
                     Me.btnInputEda.CssClass &= "DE"
                     Me.txtInputEda.ReadOnly = True
@@ -283,10 +283,10 @@ Public Class sampling
 
             ' 町丁目
             If blnNext Then
-                tblData = Me.GetTableArea(cnnConnect, 0, strErrorNoDB, "")
+                tblData = Me.GetTableArea(cnnConnect, TABLE_AREA_町丁目, strErrorNoDB, "")
                 blnNext = tblData IsNot Nothing
                 If blnNext Then
-                    Me.SetSelectItems(Me.sprSelectTown, tblData, 0)
+                    Me.SetSelectItems(Me.sprSelectTown, tblData, TABLE_AREA_町丁目)
                     tblData.Dispose()
                     tblData = Nothing
                 End If
@@ -294,10 +294,10 @@ Public Class sampling
 
             ' 投票区
             If blnNext Then
-                tblData = Me.GetTableArea(cnnConnect, 1, strErrorNoDB, "")
+                tblData = Me.GetTableArea(cnnConnect, TABLE_AREA_投票区, strErrorNoDB, "")
                 blnNext = tblData IsNot Nothing
                 If blnNext Then
-                    Me.SetSelectItems(Me.sprSelectWard, tblData, 1)
+                    Me.SetSelectItems(Me.sprSelectWard, tblData, TABLE_AREA_投票区)
                     tblData.Dispose()
                     tblData = Nothing
                 End If
@@ -454,15 +454,15 @@ Public Class sampling
         Dim strInputNumber As String = txtHidden.Text.Trim
         Dim intInputNumber As Integer = Integer.MinValue
         If strInputNumber.Length > 0 AndAlso Me.TryIntegerParse(strInputNumber, intInputNumber) Then
-            Dim intTemp As Integer = CType(10 ^ txtHidden.MaxLength, Integer)
+            Dim intLimit As Integer = CType(10 ^ txtHidden.MaxLength, Integer)
             ' Negative numbers become 0, and large ones are capped at 10^MaxLength - 1.
             ' Example: MaxLength 3 gives a cap of 999. Empty or unparsable input opens a blank
             ' popup.
             Select Case intInputNumber
                 Case Is < 0
                     intInputNumber = 0
-                Case Is >= intTemp
-                    intInputNumber = intTemp - 1
+                Case Is >= intLimit
+                    intInputNumber = intLimit - 1
             End Select
         End If
 
@@ -554,11 +554,11 @@ Public Class sampling
                         intCount = intDataCount \ intCount
                         If intCount > 5 Then
                             ' 下一桁を調整
-                            Dim intTemp As Integer = intCount Mod 10
-                            If intTemp > 0 And intTemp < 5 Then
-                                intCount -= intTemp
-                            ElseIf intTemp > 5 Then
-                                intCount -= intTemp - 5
+                            Dim intLastDigit As Integer = intCount Mod 10
+                            If intLastDigit > 0 And intLastDigit < 5 Then
+                                intCount -= intLastDigit
+                            ElseIf intLastDigit > 5 Then
+                                intCount -= intLastDigit - 5
                             End If
                         End If
 
@@ -622,10 +622,10 @@ Public Class sampling
 
             ' 取得
             If blnNext And blnTown Then
-                tblAreaCode = Me.GetTableArea(cnnConnect, 0, strErrorNoDB, strNowWhere)
+                tblAreaCode = Me.GetTableArea(cnnConnect, TABLE_AREA_町丁目, strErrorNoDB, strNowWhere)
                 blnNext = tblAreaCode IsNot Nothing
                 If blnNext Then
-                    Me.SetSelectItems(Me.sprSelectTown, tblAreaCode, 0)
+                    Me.SetSelectItems(Me.sprSelectTown, tblAreaCode, TABLE_AREA_町丁目)
                     tblAreaCode.Dispose()
                     tblAreaCode = Nothing
 
@@ -636,10 +636,10 @@ Public Class sampling
             End If
 
             If blnNext And Not blnTown Then
-                tblAreaCode = Me.GetTableArea(cnnConnect, 1, strErrorNoDB, strNowWhere)
+                tblAreaCode = Me.GetTableArea(cnnConnect, TABLE_AREA_投票区, strErrorNoDB, strNowWhere)
                 blnNext = tblAreaCode IsNot Nothing
                 If blnNext Then
-                    Me.SetSelectItems(Me.sprSelectWard, tblAreaCode, 1)
+                    Me.SetSelectItems(Me.sprSelectWard, tblAreaCode, TABLE_AREA_投票区)
                     tblAreaCode.Dispose()
                     tblAreaCode = Nothing
 
@@ -727,26 +727,26 @@ Public Class sampling
         Dim strWardCode As String = Me.GetSearchWardCode
         Dim culInputNumber As System.Globalization.DateTimeFormatInfo = Me.GetFormatGG
         ' The order is count, start, interval. ShowList receives them in this order.
-        Dim intCount(2) As Integer
+        Dim intSampling(2) As Integer
         If Not Me.chkAllShow.Checked Then
-            If Not Me.TryIntegerParse(Me.txtGetCount.Text, culInputNumber, intCount(0)) Then
+            If Not Me.TryIntegerParse(Me.txtGetCount.Text, culInputNumber, intSampling(0)) Then
                 Me.hidMessage.Value = "抽出人数の入力を確認してください。"
                 Return
             End If
-            If Not Me.TryIntegerParse(Me.txtGetStart.Text, culInputNumber, intCount(1)) Then
+            If Not Me.TryIntegerParse(Me.txtGetStart.Text, culInputNumber, intSampling(1)) Then
                 Me.hidMessage.Value = "抽出開始の入力を確認してください。"
                 Return
             End If
-            If Not Me.TryIntegerParse(Me.txtGetSkip.Text, culInputNumber, intCount(2)) Then
+            If Not Me.TryIntegerParse(Me.txtGetSkip.Text, culInputNumber, intSampling(2)) Then
                 Me.hidMessage.Value = "抽出間隔の入力を確認してください。"
                 Return
             End If
         Else
             ' Show all means start at 1, step 1, with no upper count. That is every matching row
             ' in order.
-            intCount(0) = Integer.MaxValue
-            intCount(1) = 1
-            intCount(2) = 1
+            intSampling(0) = Integer.MaxValue
+            intSampling(1) = 1
+            intSampling(2) = 1
         End If
 
         ' カウントの確認
@@ -756,7 +756,7 @@ Public Class sampling
             ' people. The result is then capped by the separate record limit.
             Dim intDataMax As Integer = Me.GetLimitRowDataCount() \ Me.mList.ActiveSheetView.ColumnHeader.Rows.Count
             intDataMax = Math.Min(intDataMax, Me.GetLimitDataGetCount())
-            If intCount(0) > intDataMax Then
+            If intSampling(0) > intDataMax Then
                 Me.hidMessage.Value = "抽出人数が大きすぎます。"
                 Return
             End If
@@ -916,7 +916,7 @@ Public Class sampling
         strClassOdd = strClassEven & "P"
 
         ' 検索結果の表示
-        strErrorNoDB = Me.ShowList(strWhere, False, False, Integer.MinValue, intCount, strArrTitle, strMessage, strClassEven, strClassOdd)
+        strErrorNoDB = Me.ShowList(strWhere, False, False, Integer.MinValue, intSampling, strArrTitle, strMessage, strClassEven, strClassOdd)
 
         If strErrorNoDB.Length > 0 Then
             Me.SetDBError(strErrorNoDB)
@@ -966,24 +966,24 @@ Public Class sampling
     End Sub
 
     Protected Sub btnInputSearch_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnInputSearch.Click
-        Dim blnShowFlagMove As Integer
+        Dim intShowFlagMove As Integer
 
         ' The flag is read before ClearList and written back after it, so it survives whatever
         ' ClearList resets. If it is missing, it is rebuilt from the checkbox's current enabled
         ' state.
         Try
-            blnShowFlagMove = DirectCast(Me.ViewState("S_SHOW_FLAG_MOVE"), Integer)
+            intShowFlagMove = DirectCast(Me.ViewState("S_SHOW_FLAG_MOVE"), Integer)
         Catch ex As Exception
             If Me.chkOtherSkipMoved.Enabled Then
-                blnShowFlagMove = 1
+                intShowFlagMove = 1
             Else
-                blnShowFlagMove = 0
+                intShowFlagMove = 0
             End If
         End Try
 
         Me.ClearList()
 
-        Me.ViewState.Add("S_SHOW_FLAG_MOVE", blnShowFlagMove)
+        Me.ViewState.Add("S_SHOW_FLAG_MOVE", intShowFlagMove)
 
         Me.mtvSampling.ActiveViewIndex = enmViewIndex.INPUT_SEARCH
         Me.Header.Title = cViewTitleSearch
@@ -993,7 +993,7 @@ Public Class sampling
 
     Protected Sub btnOutputFile_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOutputFile.Click
         ' 処理結果の取得
-        Dim blnParse As Boolean
+        Dim blnSaved As Boolean
         Dim strErrorNoDB As String
         Dim intCount As Integer
 
@@ -1101,7 +1101,7 @@ Public Class sampling
                 Me.sprOutput.Height = Me.sprList.Height
                 Dim inlIncludeHeader As FarPoint.Web.Spread.Model.IncludeHeaders = CType(1, FarPoint.Web.Spread.Model.IncludeHeaders)
                 ' ファイルに保存
-                blnParse = Me.sprOutput.SaveExcel(strOutputFileName, inlIncludeHeader)
+                blnSaved = Me.sprOutput.SaveExcel(strOutputFileName, inlIncludeHeader)
                 ' The export sheet is emptied and hidden once saved, so the copy is not rendered
                 ' with the page.
                 With Me.sprOutput.ActiveSheetView
@@ -1113,24 +1113,24 @@ Public Class sampling
 
                 ' ファイルダウンロード
                 Dim dblFilelength As Long = 0
-                If blnParse Then
+                If blnSaved Then
                     Try
                         Dim fiDownload As FileInfo
                         fiDownload = New FileInfo(strOutputFileName)
                         dblFilelength = fiDownload.Length
                         ' An empty or unreadable file counts as a failed export.
-                        blnParse = dblFilelength > 0
+                        blnSaved = dblFilelength > 0
                     Catch ex As Exception
-                        blnParse = False
+                        blnSaved = False
                     End Try
                 End If
 
                 Dim strDownloadName As String = String.Empty
-                If blnParse Then
+                If blnSaved Then
                     strDownloadName = cDownloadFileName.Replace("#", DateTime.Now.ToString("yyyyMMddHHmmss", Me.GetFormatGG()))
                 End If
 
-                If blnParse Then
+                If blnSaved Then
                     Me.Response.Buffer = True
                     Me.Response.ContentType = cContentTypeExcel
                     Me.Response.AppendHeader("Content-Disposition", "attachment; filename=""" & strDownloadName & """")
@@ -1318,8 +1318,8 @@ Public Class sampling
         Dim intReturns As Integer = Integer.MinValue
 
         ' 入力チェック
-        Dim intParam() As Integer = Me.CheckInputAge()
-        If intParam Is Nothing Then
+        Dim intDate() As Integer = Me.CheckInputAge()
+        If intDate Is Nothing Then
             Return intReturns
         End If
         Dim strAddress() As String = Me.CheckInputTown()
@@ -1342,7 +1342,7 @@ Public Class sampling
         If blnNext Then
             strWhere = Me.GetAreaSqlWhere
             ' 検索条件
-            Dim strCodeWhere As String = Me.GetSqlWhere(intParam, strAddress, strWardCode)
+            Dim strCodeWhere As String = Me.GetSqlWhere(intDate, strAddress, strWardCode)
 
             If strCodeWhere.Length > 0 Then
                 strWhere &= " AND " & strCodeWhere
@@ -1386,10 +1386,9 @@ Public Class sampling
             Dim i As Integer
             Dim tblView As DataView
             ' 処理を移す
-            Dim intEntry As Integer = -1
             ' The flags are read after this switch. The data query has already run against the
             ' earlier selection, so the switch only affects GetFlagShow.
-            strErrorNoDB = Me.ChangeUseDB(intEntry, cnnConnect)
+            strErrorNoDB = Me.ChangeUseDB(-1, cnnConnect)
             blnNext = strErrorNoDB.Length = 0
 
             If blnNext Then
@@ -1405,7 +1404,7 @@ Public Class sampling
                 ' index, or RowFilter fails. Flags equal to 1 filter nothing.
                 For i = 0 To intFlag.Length - 1
                     Select Case intFlag(i)
-                        Case 1
+                        Case FLAG_VIEW_DISPLAY
                         Case Else
                             If strWhere.Length > 0 Then
                                 strWhere &= " AND "
@@ -1455,14 +1454,14 @@ Public Class sampling
     ''' <returns>投票区のコード</returns>
     ''' <remarks></remarks>
     Private Function GetSearchWardCode() As String
-        Dim intVar As Integer = Integer.MinValue
+        Dim intWardNumber As Integer = Integer.MinValue
         Dim culInputNumber As System.Globalization.DateTimeFormatInfo = Me.GetFormatGG
-        Me.TryIntegerParse(Me.txtInputWard.Text, culInputNumber, intVar)
+        Me.TryIntegerParse(Me.txtInputWard.Text, culInputNumber, intWardNumber)
         Dim strReturns As String = String.Empty
 
         ' A negative or unparsable ward entry gives an empty code, which adds no ward condition.
-        If intVar >= 0 Then
-            strReturns = Me.GetCodeValueSetting(intVar.ToString, mPlaceCodeWard)
+        If intWardNumber >= 0 Then
+            strReturns = Me.GetCodeValueSetting(intWardNumber.ToString, mPlaceCodeWard)
         End If
 
         Return strReturns

@@ -981,8 +981,7 @@ Namespace ASP
             ctrl.ID = "sprSelectTown"
             ctrl.BorderColor = Color.Black
             ctrl.BorderStyle = BorderStyle.Solid
-            Dim borderWidth As New Unit(1.0R, UnitType.Pixel)
-            ctrl.BorderWidth = borderWidth
+            ctrl.BorderWidth = New Unit(1.0R, UnitType.Pixel)
             ctrl.DesignString = "<?xml version=""1.0"" encoding=""utf-8""?><Spread />"
             ' Index 0 is valid only because BuildControlSelectTownSheets adds exactly one sheet.
             ctrl.ActiveSheetViewIndex = 0
@@ -1142,8 +1141,7 @@ Namespace ASP
             ' Index 0 refers to the one sheet added by BuildControlSelectWardSheets.
             ctrl.ActiveSheetViewIndex = 0
             ctrl.DesignString = "<?xml version=""1.0"" encoding=""utf-8""?><Spread />"
-            Dim borderWidth As New Unit(1.0R, UnitType.Pixel)
-            ctrl.BorderWidth = borderWidth
+            ctrl.BorderWidth = New Unit(1.0R, UnitType.Pixel)
             ctrl.BorderStyle = BorderStyle.Solid
             ctrl.BorderColor = Color.Black
             CType(ctrl, IAttributeAccessor).SetAttribute("Style", "cursor: hand")
@@ -1793,8 +1791,7 @@ Namespace ASP
             ctrl.VerticalScrollBarPolicy = FarPoint.Web.Spread.ScrollBarPolicy.AsNeeded
             ctrl.BorderColor = Color.Black
             ctrl.BorderStyle = BorderStyle.Solid
-            Dim borderWidth As New Unit(1.0R, UnitType.Pixel)
-            ctrl.BorderWidth = borderWidth
+            ctrl.BorderWidth = New Unit(1.0R, UnitType.Pixel)
             ' Built but not rendered while Visible is False. Server code can still fill and read
             ' the sheet without anything being sent to the browser.
             ctrl.Visible = False
