@@ -191,11 +191,11 @@ Public Class personal
     Protected Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim conData As System.Data.SqlClient.SqlConnection
         Dim strError As String
-        Dim intUseKey As Integer = 1
-        Dim intUseBook As Integer = 1
+        Dim intUseTownCode As Integer = 1
+        Dim intUseBookNumber As Integer = 1
         Dim bolNoError As Boolean = True
         Dim dtbSelect As System.Data.DataTable = Nothing
-        Dim intCommand() As Integer = Nothing
+        Dim intFlagShow() As Integer = Nothing
 
 
         If IsPostBack() Then
@@ -252,8 +252,8 @@ Public Class personal
             '町コード取得
             If bolNoError Then
                 ' A Nothing result means failure, with the reason in strError.
-                intCommand = GetFlagShowAndUseKey(conData, strError, intUseBook, intUseKey, Integer.MinValue)
-                bolNoError = Not (intCommand Is Nothing)
+                intFlagShow = GetFlagShowAndUseKey(conData, strError, intUseBookNumber, intUseTownCode, Integer.MinValue)
+                bolNoError = Not (intFlagShow Is Nothing)
                 If bolNoError Then
                     strError = ChangeUseDB(mEntryCount, conData)
                     bolNoError = strError.Length = 0
@@ -261,7 +261,7 @@ Public Class personal
             End If
 
             'テキストボックス、ボタンの書式設定
-            If bolNoError AndAlso intUseKey <> 1 Then
+            If bolNoError AndAlso intUseTownCode <> 1 Then
                 ' A use flag other than 1 locks town selection. DE and NU are appended to the
                 ' existing CSS class names.
                 Me.btnSelectTown.Enabled = False
@@ -271,7 +271,7 @@ Public Class personal
                 Me.txtTownName.CssClass &= "NU"
             End If
 
-            If bolNoError AndAlso intUseBook <> 1 Then
+            If bolNoError AndAlso intUseBookNumber <> 1 Then
                 ' A book flag other than 1 hides the book input entirely.
                 Me.btnBook.Enabled = False
                 Me.btnBook.Visible = False
@@ -444,14 +444,14 @@ Public Class personal
 
             '入力対象を特定
             Dim intMode As Integer = Integer.MinValue
-            ' intMode is later matched against enmLinkType.BOOK, PAGE and LINE, so these values 1,
-            ' 2 and 3 must equal those members. Otherwise no session key or target box is chosen.
+            ' intMode is later matched against enmLinkType.BOOK, PAGE and LINE. Otherwise no session
+            ' key or target box is chosen.
             If .Equals(btnBook) Then
-                intMode = 1
+                intMode = enmLinkType.BOOK
             ElseIf .Equals(btnPage) Then
-                intMode = 2
+                intMode = enmLinkType.PAGE
             ElseIf .Equals(btnLine) Then
-                intMode = 3
+                intMode = enmLinkType.LINE
             End If
 
             'セッション情報の取得
@@ -692,8 +692,7 @@ Public Class personal
     '使用休止 戻る ボタンクリック
     Protected Sub btnEndPause_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEndPause.Click
         Dim intKind As Integer = Integer.MinValue
-        Dim hidTemp As System.Web.UI.WebControls.HiddenField = hidPauseKind
-        TryIntegerParse(hidTemp.Value, intKind)
+        TryIntegerParse(hidPauseKind.Value, intKind)
         Select Case intKind
             Case enmViewIndex.PERSONAL_MAIN
                 mtvPersonal.ActiveViewIndex = enmViewIndex.PERSONAL_MAIN
@@ -715,7 +714,7 @@ Public Class personal
         Dim ftiG As System.Globalization.DateTimeFormatInfo
         Dim strWhere As String
         Dim strDetails() As String
-        Dim strAttribute() As String = Nothing
+        Dim strNumberCodes() As String = Nothing
         Dim bolNoError As Boolean = True
         Dim strShowTown As String = String.Empty
         ftiG = GetFormatGG()
@@ -732,7 +731,7 @@ Public Class personal
         End If
         ' With 全名簿 checked no town code is used, so the search spans every town.
         If bolNoError And Not chkAllEntry.Checked Then strShowTown = GetSearchTownCode()
-        If bolNoError Then strAttribute = GetSearchNumberCodes()
+        If bolNoError Then strNumberCodes = GetSearchNumberCodes()
 
         '生年月日チェック 
         If bolNoError And (txtBDay.Text.Length > 0) Then
@@ -811,25 +810,25 @@ Public Class personal
             strWhere &= "d.[d_maticd] = '" & Replace(strShowTown, "'", "''") & "'"
         End If
 
-        If strAttribute IsNot Nothing Then
+        If strNumberCodes IsNot Nothing Then
             Dim intAttr As Integer
             Dim strColumn As String
-            For intAttr = 0 To strAttribute.Length - 1 Step 1
-                If Not String.IsNullOrEmpty(strAttribute(intAttr)) Then
+            For intAttr = 0 To strNumberCodes.Length - 1 Step 1
+                If Not String.IsNullOrEmpty(strNumberCodes(intAttr)) Then
                     If strWhere.Length > 0 Then strWhere &= " AND "
                     strColumn = String.Empty
                     ' Indexes 0 to 3 of GetSearchNumberCodes map to ward, book, page and line.
                     Select Case intAttr
-                        Case 0
+                        Case enmTargetNumberKind.投票区
                             strColumn = "d_tou"
-                        Case 1
+                        Case enmTargetNumberKind.簿冊
                             strColumn = "d_bo"
-                        Case 2
+                        Case enmTargetNumberKind.頁
                             strColumn = "d_pj"
-                        Case 3
+                        Case enmTargetNumberKind.行
                             strColumn = "d_gyo"
                     End Select
-                    strWhere &= "d.[" & strColumn & "] = '" & Replace(strAttribute(intAttr), "'", "''") & "'"
+                    strWhere &= "d.[" & strColumn & "] = '" & Replace(strNumberCodes(intAttr), "'", "''") & "'"
                 End If
             Next intAttr
         End If
@@ -878,25 +877,25 @@ Public Class personal
 
         '全名簿でなければ町丁目選択表も設定（表示用）
         If strShowTown.Length > 0 Then
-            Dim intTown1 As Integer
-            Dim intTown2 As Integer
+            Dim intCol As Integer
+            Dim intRow As Integer
             ' The town grid holds code and name side by side in column pairs, so only even columns
             ' are searched. A match is selected as a two-cell block.
-            For intTown1 = 0 To sprSelectTown.ActiveSheetView.ColumnCount - 1 Step 2
-                For intTown2 = 0 To sprSelectTown.ActiveSheetView.RowCount - 1 Step 1
-                    If strShowTown = sprSelectTown.ActiveSheetView.Cells(intTown2, intTown1).Text Then
-                        txtTownCode.Text = sprSelectTown.ActiveSheetView.Cells(intTown2, intTown1).Text
-                        txtTownName.Text = sprSelectTown.ActiveSheetView.Cells(intTown2, intTown1 + 1).Text
+            For intCol = 0 To sprSelectTown.ActiveSheetView.ColumnCount - 1 Step 2
+                For intRow = 0 To sprSelectTown.ActiveSheetView.RowCount - 1 Step 1
+                    If strShowTown = sprSelectTown.ActiveSheetView.Cells(intRow, intCol).Text Then
+                        txtTownCode.Text = sprSelectTown.ActiveSheetView.Cells(intRow, intCol).Text
+                        txtTownName.Text = sprSelectTown.ActiveSheetView.Cells(intRow, intCol + 1).Text
                         With sprSelectTown.ActiveSheetView
                             .SelectionModel.ClearSelection()
-                            .ActiveRow = intTown2 : .ActiveColumn = intTown1
-                            .SelectionModel.AddSelection(intTown2, intTown1, 1, 2)
+                            .ActiveRow = intRow : .ActiveColumn = intCol
+                            .SelectionModel.AddSelection(intRow, intCol, 1, 2)
                         End With
                         Exit For
                     End If
-                Next intTown2
+                Next intRow
                 If txtTownName.Text.Length > 0 Then Exit For
-            Next intTown1
+            Next intCol
         End If
 
         ltrName.Text = txtName.Text
@@ -959,13 +958,13 @@ Public Class personal
 
     '入手情報日付を西暦から和暦へ
     Private Function ChangeDate(ByRef strDate As String, ByRef FormatGG As System.Globalization.DateTimeFormatInfo, ByRef FormatJP As System.Globalization.DateTimeFormatInfo, ByRef bolWide As Boolean) As String
-        Dim dtmString As Date
-        Dim strString As String = String.Empty
+        Dim dtmDate As Date
+        Dim strResult As String = String.Empty
         ' An unparsable date gives an empty string. The era format comes from FormatJP.
-        If TryDateParse(strDate, FormatGG, dtmString) Then
-            strString = dtmString.ToString("ggy年M月d日", FormatJP)
+        If TryDateParse(strDate, FormatGG, dtmDate) Then
+            strResult = dtmDate.ToString("ggy年M月d日", FormatJP)
         End If
-        Return strString
+        Return strResult
     End Function
 
     '個人詳細データクリア
@@ -1063,7 +1062,7 @@ Public Class personal
         Dim strSelect As String             '情報検索用ＳＱＬ文字列
         Dim intLoop As Integer              'ＬＯＯＰカウンタ
         Dim intRow As Integer
-        Dim intChange As Integer
+        Dim intKeyLedger As Integer
         Dim strChangeArray() As String
         Dim ftiG, ftiJP As System.Globalization.DateTimeFormatInfo
 
@@ -1088,9 +1087,9 @@ Public Class personal
 
         ' intRow stays Integer.MinValue when the selected ledger is not among the registration
         ' dates. The history scan then stores nothing.
-        If bolNoError AndAlso TryIntegerParse(pKeys(1), ftiG, intChange) Then
+        If bolNoError AndAlso TryIntegerParse(pKeys(TAG_INDEX_台帳番号), ftiG, intKeyLedger) Then
             For intEntryCount = 0 To dtbEntry.Rows.Count - 1
-                If CType(dtbEntry.Rows(intEntryCount).Item("Value"), Integer) = intChange Then
+                If CType(dtbEntry.Rows(intEntryCount).Item("Value"), Integer) = intKeyLedger Then
                     With txtDetails00
                         .Text = ChangeDate(dtbEntry.Rows(intEntryCount).Item("Text").ToString, ftiG, ftiJP, True)
                     End With
@@ -1108,7 +1107,7 @@ Public Class personal
             Try
                 ' A ledger key that is not a number throws here, and the exception text becomes
                 ' the error message.
-                intGetEntryLedger = CType(pKeys(1), Integer)
+                intGetEntryLedger = CType(pKeys(TAG_INDEX_台帳番号), Integer)
                 strError = ChangeUseDB(intGetEntryLedger, conData)
             Catch ex As Exception
                 strError = ex.Message
@@ -1125,10 +1124,10 @@ Public Class personal
 
         If bolNoError Then
             '個人データテーブルの取得
-            strSelect = " WHERE d.[d_tou] = '" & Replace(pKeys(2), "'", "''") & "'"
-            strSelect &= " AND d.[d_bo] = '" & Replace(pKeys(3), "'", "''") & "'"
-            strSelect &= " AND d.[d_pj] = '" & Replace(pKeys(4), "'", "''") & "'"
-            strSelect &= " AND d.[d_gyo] = '" & Replace(pKeys(5), "'", "''") & "'"
+            strSelect = " WHERE d.[d_tou] = '" & Replace(pKeys(TAG_INDEX_投票区), "'", "''") & "'"
+            strSelect &= " AND d.[d_bo] = '" & Replace(pKeys(TAG_INDEX_簿冊番号), "'", "''") & "'"
+            strSelect &= " AND d.[d_pj] = '" & Replace(pKeys(TAG_INDEX_頁番号), "'", "''") & "'"
+            strSelect &= " AND d.[d_gyo] = '" & Replace(pKeys(TAG_INDEX_行番号), "'", "''") & "'"
             ' Reads the person by ward, book, page and line in the selected ledger. Only the first
             ' row is used.
             dtbInfo = GetTable(GetPersonalSql(strSelect, intGetEntryLedger), conData, strError)
@@ -1196,8 +1195,8 @@ Public Class personal
 
         '履歴
         If bolNoError Then
-            Dim intChangeableArea As Integer
-            Dim intChangeableNumber As Integer
+            Dim intLastEntryRow As Integer
+            Dim intFirstEntryRow As Integer
             Dim intCheck As Integer
             Dim intSearch As Integer
             Dim intChangeStep As Integer
@@ -1205,8 +1204,8 @@ Public Class personal
             Dim bolEnabled As Boolean
             Dim bolBroken As Boolean
 
-            intChangeableArea = Integer.MinValue
-            intChangeableNumber = Integer.MinValue
+            intLastEntryRow = Integer.MinValue
+            intFirstEntryRow = Integer.MinValue
 
             '個人番号同一の台帳が何処までかを検知し、異なる住所コード・台帳番号を記録しておく
             For intCheck = 0 To 1 Step 1
@@ -1254,18 +1253,18 @@ Public Class personal
                             If Not (bolSameKojin) And bolEnabled Then
                                 ' intSearch - intChangeStep is the previous row, which still
                                 ' matched.
-                                intChangeableNumber = intSearch - intChangeStep
+                                intFirstEntryRow = intSearch - intChangeStep
                             ElseIf bolSameKojin And intSearch = 0 Then
-                                intChangeableNumber = intSearch
+                                intFirstEntryRow = intSearch
                             End If
-                            bolBroken = (intChangeableNumber <> Integer.MinValue)
+                            bolBroken = (intFirstEntryRow <> Integer.MinValue)
                         Else
                             If Not (bolSameKojin) And bolEnabled Then
-                                intChangeableArea = intSearch - intChangeStep
+                                intLastEntryRow = intSearch - intChangeStep
                             ElseIf bolSameKojin And intSearch = dtbEntry.Rows.Count - 1 Then
-                                intChangeableArea = intSearch
+                                intLastEntryRow = intSearch
                             End If
-                            bolBroken = (intChangeableArea <> Integer.MinValue)
+                            bolBroken = (intLastEntryRow <> Integer.MinValue)
                         End If
                         bolEnabled = bolSameKojin
                         intSearch += intChangeStep
@@ -1274,21 +1273,21 @@ Public Class personal
             Next intCheck
 
             If bolNoError Then
-                If intChangeableArea <> Integer.MinValue Then
-                    txtDetails01.Text = ChangeDate(dtbEntry.Rows(intChangeableArea).Item("Text").ToString, ftiG, ftiJP, True)
+                If intLastEntryRow <> Integer.MinValue Then
+                    txtDetails01.Text = ChangeDate(dtbEntry.Rows(intLastEntryRow).Item("Text").ToString, ftiG, ftiJP, True)
                 End If
                 ' The lower end is only shown when it is above index 0. A run that reaches the
                 ' first row leaves txtDetails02 empty.
-                If intChangeableNumber <> Integer.MinValue And intChangeableNumber > 0 Then
-                    txtDetails02.Text = ChangeDate(dtbEntry.Rows(intChangeableNumber).Item("Text").ToString, ftiG, ftiJP, True)
+                If intFirstEntryRow <> Integer.MinValue And intFirstEntryRow > 0 Then
+                    txtDetails02.Text = ChangeDate(dtbEntry.Rows(intFirstEntryRow).Item("Text").ToString, ftiG, ftiJP, True)
                 End If
                 Dim arrHistory As System.Collections.ArrayList
                 arrHistory = New System.Collections.ArrayList
-                If intChangeableArea <> Integer.MinValue Then
+                If intLastEntryRow <> Integer.MinValue Then
                     ' Walks from the high end down to the low end, so arrHistory(0) is the row at
-                    ' intChangeableArea. SetHistoryView depends on that order: it opens its
+                    ' intLastEntryRow. SetHistoryView depends on that order: it opens its
                     ' connection on the ledger of element 0 and switches for the rest.
-                    For intCheck = intChangeableArea To intChangeableNumber Step -1
+                    For intCheck = intLastEntryRow To intFirstEntryRow Step -1
                         arrHistory.Add(New String() {dtbEntry.Rows(intCheck).Item("Text").ToString, dtbEntry.Rows(intCheck).Item("Value").ToString})
                     Next intCheck
                 End If
@@ -1354,13 +1353,13 @@ Public Class personal
         txtHistory01.Text = txtDetails09.Text
         txtHistory02.Text = txtDetails10.Text
 
-        Dim intFirstLedger As Integer
+        Dim intLedger As Integer
         ' Element 0 is the high end of the run stored by SetDetailsView. The connection is opened
         ' on that ledger, so the first pass needs no switch.
-        intFirstLedger = CType(CType(arrHistory(0), String())(1), Integer)  '一番最新の登録の台帳番号
+        intLedger = CType(CType(arrHistory(0), String())(1), Integer)  '一番最新の登録の台帳番号
 
         'データベースのオープン
-        conTargetPersonal = CreateConnection(intFirstLedger)                   '最初は今の履歴が読み込まれる
+        conTargetPersonal = CreateConnection(intLedger)                   '最初は今の履歴が読み込まれる
         strError = OpenConnection(conTargetPersonal)                     'データベース接続
         bolNoError = strError.Length = 0
 
@@ -1384,8 +1383,8 @@ Public Class personal
             For intCheck = 0 To arrHistory.Count - 1 Step 1
                 strData = CType(arrHistory(intCheck), String())
                 If intCheck > 0 Then '変更に次の情報が得られる
-                    intFirstLedger = CType(strData(1), Integer)
-                    strError = ChangeUseDB(intFirstLedger, conTargetPersonal)
+                    intLedger = CType(strData(1), Integer)
+                    strError = ChangeUseDB(intLedger, conTargetPersonal)
                     bolNoError = (strError.Length < 1)
                 End If
                 If bolNoError Then
@@ -1397,14 +1396,14 @@ Public Class personal
                         .RowCount += 1
                         .Rows(.RowCount - 1).Resizable = False
                         .RowHeader.Cells(.RowCount - 1, 0).Text = (intCheck + 1).ToString
-                        .Cells(.RowCount - 1, 0).Text = ChangeDate(strData(0), ftiG, ftiJP, True)
+                        .Cells(.RowCount - 1, enmHistoryCol.登録日).Text = ChangeDate(strData(0), ftiG, ftiJP, True)
                         ' A ledger where the person has no row still gets a line with only its
                         ' date.
                         If dtbInfo.Rows.Count > 0 Then
-                            .Cells(.RowCount - 1, 1).Text = dtbInfo.Rows(0).Item("投票区").ToString
-                            .Cells(.RowCount - 1, 2).Text = dtbInfo.Rows(0).Item("簿冊番号").ToString
-                            .Cells(.RowCount - 1, 3).Text = dtbInfo.Rows(0).Item("頁番号").ToString
-                            .Cells(.RowCount - 1, 4).Text = dtbInfo.Rows(0).Item("行番号").ToString
+                            .Cells(.RowCount - 1, enmHistoryCol.投票区).Text = dtbInfo.Rows(0).Item("投票区").ToString
+                            .Cells(.RowCount - 1, enmHistoryCol.簿冊).Text = dtbInfo.Rows(0).Item("簿冊番号").ToString
+                            .Cells(.RowCount - 1, enmHistoryCol.頁).Text = dtbInfo.Rows(0).Item("頁番号").ToString
+                            .Cells(.RowCount - 1, enmHistoryCol.行).Text = dtbInfo.Rows(0).Item("行番号").ToString
                         End If
                     End With
                     dtbInfo.Clear()
