@@ -8,8 +8,7 @@ Partial Public Class inspection
     Private Const cCssSearchActive As String = "cssSearchAC"
 
     ''' <summary>
-    ''' These values must match the order of the views inside mtvInspection. Some handlers use 0
-    ''' directly for INSPECTION_MAIN.
+    ''' These values must match the order of the views inside mtvInspection.
     ''' </summary>
     Private Enum enmViewIndex
         INSPECTION_MAIN = 0
@@ -87,8 +86,8 @@ Partial Public Class inspection
             Dim wkResult As Boolean = True
             Dim wkDt As DataTable = Nothing
             Dim wkFlagShowInfo() As Integer = Nothing
-            Dim wkResWardButton As Integer = 1
-            Dim wkResBookButton As Integer = 1
+            Dim wkUseTownCode As Integer = 1
+            Dim wkUseBookNumber As Integer = 1
 
             btnSearch.CssClass = cCssSearchNormal
             sprList.UseClipboard = False
@@ -124,22 +123,22 @@ Partial Public Class inspection
             End If
 
             If wkResult = True Then
-                Dim wkUseKey As Integer = Integer.MinValue
-                wkFlagShowInfo = GetFlagShowAndUseKey(SqlConn, errMessage, wkResBookButton, wkResWardButton, wkUseKey)
+                Dim wkUseAddCodeEda As Integer = Integer.MinValue
+                wkFlagShowInfo = GetFlagShowAndUseKey(SqlConn, errMessage, wkUseBookNumber, wkUseTownCode, wkUseAddCodeEda)
                 wkResult = (wkFlagShowInfo IsNot Nothing)
             End If
 
             If wkResult = True Then
-                ' If the ward setting is not 1, town selection is locked. The "DE" suffix is both
+                ' If the town-code setting is not 1, town selection is locked. The "DE" suffix is both
                 ' a style and the marker that btnEndInputNum_Click checks.
-                If wkResWardButton <> 1 Then
+                If wkUseTownCode <> 1 Then
                     btnSelectTown.Enabled = False
                     btnSelectTown.CssClass += "DE"
                     txtTownCode.ReadOnly = True
                     txtTownCode.CssClass += "NU"
                     txtTownName.CssClass += "NU"
                 End If
-                If wkResBookButton <> 1 Then
+                If wkUseBookNumber <> 1 Then
                     btnBook.Enabled = False
                     btnBook.CssClass += "DE"
                     btnSearchBookPrev.Enabled = False
@@ -159,20 +158,20 @@ Partial Public Class inspection
             End If
 
             If wkResult = True Then
-                wkDt = GetTableArea(SqlConn, 0, errMessage, "")
+                wkDt = GetTableArea(SqlConn, TABLE_AREA_町丁目, errMessage, "")
                 wkResult = (wkDt IsNot Nothing)
                 If wkResult = True Then
-                    SetSelectItems(sprSelectTown, wkDt, 0)
+                    SetSelectItems(sprSelectTown, wkDt, TABLE_AREA_町丁目)
                     wkDt.Dispose()
                     wkDt = Nothing
                 End If
             End If
 
             If wkResult = True Then
-                wkDt = GetTableArea(SqlConn, 1, errMessage, "")
+                wkDt = GetTableArea(SqlConn, TABLE_AREA_投票区, errMessage, "")
                 wkResult = (wkDt IsNot Nothing)
                 If wkResult = True Then
-                    SetSelectItems(sprSelectWard, wkDt, 1)
+                    SetSelectItems(sprSelectWard, wkDt, TABLE_AREA_投票区)
                     wkDt.Dispose()
                     wkDt = Nothing
                 End If
@@ -241,19 +240,19 @@ Partial Public Class inspection
     Protected Sub btnNumber_Click(sender As Object, e As EventArgs) Handles btnBook.Click, btnPage.Click
         Dim wkBtn As System.Web.UI.WebControls.Button = sender
         Dim errMessage As String
-        Dim areaNumCompare As Boolean
+        Dim isAreaChanged As Boolean
         Dim inputNumKind As Integer = Integer.MinValue
         If wkBtn.Equals(btnBook) = True Then
-            inputNumKind = 1
+            inputNumKind = enmTargetNumberKind.簿冊
         ElseIf wkBtn.Equals(btnPage) = True Then
-            inputNumKind = 2
+            inputNumKind = enmTargetNumberKind.頁
         End If
 
         Dim paramName As String = String.Empty
         Select Case inputNumKind
-            Case 1
+            Case enmTargetNumberKind.簿冊
                 paramName = "S_LAST_BOOK_FIND"
-            Case 2
+            Case enmTargetNumberKind.頁
                 paramName = "S_LAST_PAGE_FIND"
         End Select
 
@@ -272,9 +271,9 @@ Partial Public Class inspection
         Next
         ' The key is compared with the one saved from the last message. A changed area makes
         ' SetInputNumberAreaMessage rebuild the message.
-        areaNumCompare = (Not GetSessionStr(paramName).Equals(areaNumCompareParam))
+        isAreaChanged = (Not GetSessionStr(paramName).Equals(areaNumCompareParam))
 
-        errMessage = SetInputNumberAreaMessage(areaNumCompare, inputNumKind, SeachTownCode, SeachNumberCode(0), SeachNumberCode(1))
+        errMessage = SetInputNumberAreaMessage(isAreaChanged, inputNumKind, SeachTownCode, SeachNumberCode(enmTargetNumberKind.投票区), SeachNumberCode(enmTargetNumberKind.簿冊))
 
         If errMessage.Length > 0 Then
             SetDBError(errMessage)
@@ -288,9 +287,9 @@ Partial Public Class inspection
         Dim inputNum As Integer = Integer.MinValue
         Dim inputNumSource As System.Web.UI.WebControls.TextBox = Nothing
         Select Case inputNumKind
-            Case 1
+            Case enmTargetNumberKind.簿冊
                 inputNumSource = txtBookNum
-            Case 2
+            Case enmTargetNumberKind.頁
                 inputNumSource = txtPageNum
         End Select
 
@@ -300,11 +299,11 @@ Partial Public Class inspection
         If inputNumText.Length > 0 AndAlso TryIntegerParse(inputNumText, inputNum) = True Then
             ' The value is clamped to 0 … 10^MaxLength − 1. For example, MaxLength 3 with
             ' 12345 becomes 999.
-            Dim i As Integer = Math.Pow(10, inputNumSource.MaxLength)
+            Dim inputNumLimit As Integer = Math.Pow(10, inputNumSource.MaxLength)
             If inputNum < 0 Then
                 inputNum = 0
-            ElseIf inputNum >= i Then
-                inputNum = i - 1
+            ElseIf inputNum >= inputNumLimit Then
+                inputNum = inputNumLimit - 1
             End If
         End If
 
@@ -387,21 +386,21 @@ Partial Public Class inspection
         ClearList()
         btnSearch.CssClass = cCssSearchActive
 
-        Dim btnSearchAction As enmSearchAction = enmSearchAction.NORMAL
+        Dim searchAction As enmSearchAction = enmSearchAction.NORMAL
         Dim btnSrc As System.Web.UI.WebControls.Button = sender
 
         If btnSrc.Equals(btnSearchWardPrev) Then
-            btnSearchAction = enmSearchAction.SECTION_NUMBER
+            searchAction = enmSearchAction.WARD_DECREASE
         ElseIf btnSrc.Equals(btnSearchWardNext) Then
-            btnSearchAction = enmSearchAction.WARD_INCREASE
+            searchAction = enmSearchAction.WARD_INCREASE
         ElseIf btnSrc.Equals(btnSearchBookPrev) Then
-            btnSearchAction = enmSearchAction.SECTION_BOOK
+            searchAction = enmSearchAction.BOOK_DECREASE
         ElseIf btnSrc.Equals(btnSearchBookNext) Then
-            btnSearchAction = enmSearchAction.BOOK_INCREASE
+            searchAction = enmSearchAction.BOOK_INCREASE
         ElseIf btnSrc.Equals(btnSearchPagePrev) Then
-            btnSearchAction = enmSearchAction.SECTION_PAGE
+            searchAction = enmSearchAction.PAGE_DECREASE
         ElseIf btnSrc.Equals(btnSearchPageNext) Then
-            btnSearchAction = enmSearchAction.PAGE_INCREASE
+            searchAction = enmSearchAction.PAGE_INCREASE
         Else
             Exit Sub
         End If
@@ -411,11 +410,11 @@ Partial Public Class inspection
         ' VB takes the first matching Case, so the order must stay from highest to lowest. A page
         ' move keeps ward and book. A book move clears the page. A ward move clears both book and
         ' page, so the move lands on the first entry of the new book or ward.
-        Select Case btnSearchAction
+        Select Case searchAction
             Case >= enmSearchAction.PAGE_DECREASE
             Case >= enmSearchAction.BOOK_DECREASE
                 searchCodes(2) = Integer.MinValue
-            Case >= enmSearchAction.SECTION_WARD
+            Case >= enmSearchAction.WARD_DECREASE
                 searchCodes(1) = Integer.MinValue
                 searchCodes(2) = Integer.MinValue
         End Select
@@ -458,7 +457,7 @@ Partial Public Class inspection
             Dim searchMaxNum As Integer
             ' The upper bound is 10 to the power of (box MaxLength + 1). For example, MaxLength 3
             ' gives 10000.
-            Select Case btnSearchAction
+            Select Case searchAction
                 Case >= enmSearchAction.PAGE_DECREASE
                     searchMaxNum = Math.Pow(10, txtPageNum.MaxLength + 1)
                 Case >= enmSearchAction.BOOK_DECREASE
@@ -493,8 +492,8 @@ Partial Public Class inspection
             ' ward 5 and book 3 gives ward = 5 AND book > 3, so the result is the first page of
             ' the next book.
             For loop1 As Integer = 0 To searchCodes.Length - 1
-                Select Case btnSearchAction
-                    Case 10 + loop1 * 2
+                Select Case searchAction
+                    Case enmSearchAction.WARD_DECREASE + loop1 * 2
                         If searchCodes(loop1) >= firstCodes(loop1) Then
                             sqlText &= " AND" & numberCodeFields(loop1) & "< " & searchCodes(loop1).ToString
                             seachOrder(loop1) = "DESC"
@@ -505,7 +504,7 @@ Partial Public Class inspection
                         ' This lower bound keeps values at or above firstCodes. Books start at 1;
                         ' wards and pages start at 0.
                         sqlText &= " AND" & numberCodeFields(loop1) & "> " & (firstCodes(loop1) - 1).ToString
-                    Case 10 + loop1 * 2 + 1
+                    Case enmSearchAction.WARD_DECREASE + loop1 * 2 + 1
                         If searchCodes(loop1) >= firstCodes(loop1) Then
                             sqlText &= " AND" & numberCodeFields(loop1) & "> " & searchCodes(loop1).ToString
                         Else
@@ -514,7 +513,7 @@ Partial Public Class inspection
                         sqlText &= " AND" & numberCodeFields(loop1) & "< " & searchMaxNum.ToString
                         seachOrder(loop1) = "ASC"
                     ' The action belongs to a deeper level, so this level keeps its current value.
-                    Case Is >= 10 + (loop1 + 1) * 2
+                    Case Is >= enmSearchAction.WARD_DECREASE + (loop1 + 1) * 2
                         sqlText &= " AND" & numberCodeFields(loop1) & "= " & searchCodes(loop1).ToString
                         seachOrder(loop1) = "ASC"
                 End Select
@@ -537,16 +536,16 @@ Partial Public Class inspection
                     searchCodes(1) = wkDt.Rows(0)("簿冊")
                     searchCodes(2) = wkDt.Rows(0)("頁")
                 Else
-                    Select Case btnSearchAction
-                        Case enmSearchAction.SECTION_NUMBER
+                    Select Case searchAction
+                        Case enmSearchAction.WARD_DECREASE
                             hidMessage.Value = "前の投票区の情報は存在しません。"
                         Case enmSearchAction.WARD_INCREASE
                             hidMessage.Value = "次の投票区の情報は存在しません。"
-                        Case enmSearchAction.SECTION_BOOK
+                        Case enmSearchAction.BOOK_DECREASE
                             hidMessage.Value = "前の簿冊の情報は存在しません。"
                         Case enmSearchAction.BOOK_INCREASE
                             hidMessage.Value = "次の簿冊の情報は存在しません。"
-                        Case enmSearchAction.SECTION_PAGE
+                        Case enmSearchAction.PAGE_DECREASE
                             hidMessage.Value = "前の頁の情報は存在しません。"
                         Case enmSearchAction.PAGE_INCREASE
                             hidMessage.Value = "次の頁の情報は存在しません。"
@@ -611,7 +610,7 @@ Partial Public Class inspection
         Dim LastSearchNum As String
         If bTown = True Then
             LastSearchNum = GetSessionStr("S_LAST_TOWN_FIND")
-            SearchNum = GetSearchNumberCode(0)
+            SearchNum = GetSearchNumberCode(enmTargetNumberKind.投票区)
         Else
             LastSearchNum = GetSessionStr("S_LAST_WARD_FIND")
             SearchNum = GetSearchTownCode()
@@ -629,10 +628,10 @@ Partial Public Class inspection
             Dim wkResult As Boolean = errMessage.Length = 0
 
             If wkResult = True And bTown = True Then
-                wkDt = GetTableArea(SqlConn, 0, errMessage, SearchNum)
+                wkDt = GetTableArea(SqlConn, TABLE_AREA_町丁目, errMessage, SearchNum)
                 wkResult = (wkDt IsNot Nothing)
                 If wkResult = True Then
-                    SetSelectItems(sprSelectTown, wkDt, 0)
+                    SetSelectItems(sprSelectTown, wkDt, TABLE_AREA_町丁目)
                     wkDt.Dispose()
                     wkDt = Nothing
                     ' The key is saved only after the list loads, so a failed load is retried on
@@ -642,10 +641,10 @@ Partial Public Class inspection
             End If
 
             If wkResult = True And bTown = False Then
-                wkDt = GetTableArea(SqlConn, 1, errMessage, SearchNum)
+                wkDt = GetTableArea(SqlConn, TABLE_AREA_投票区, errMessage, SearchNum)
                 wkResult = (wkDt IsNot Nothing)
                 If wkResult = True Then
-                    SetSelectItems(sprSelectWard, wkDt, 1)
+                    SetSelectItems(sprSelectWard, wkDt, TABLE_AREA_投票区)
                     wkDt.Dispose()
                     wkDt = Nothing
                     SaveSessionStr("S_LAST_WARD_FIND", SearchNum)
@@ -674,19 +673,19 @@ Partial Public Class inspection
     End Sub
 
     Protected Sub btnSelectCancel_Click(sender As Object, e As EventArgs) Handles btnSelectCancelTown.Click, btnSelectCancelWard.Click
-        mtvInspection.ActiveViewIndex = 0
+        mtvInspection.ActiveViewIndex = enmViewIndex.INSPECTION_MAIN
         Me.Header.Title = GetMainViewTitle()
     End Sub
 
     Protected Sub btnSelectClear_Click(sender As Object, e As EventArgs) Handles btnSelectClearTown.Click, btnSelectClearWard.Click
-        Dim wkStr As String = Nothing
+        Dim wkOldCode As String = Nothing
 
         If CType(sender, System.Web.UI.WebControls.Button).Equals(btnSelectClearTown) = True Then
             ' The old value is captured before clearing, so the list is cleared only when there
             ' was something to remove.
-            wkStr = txtTownCode.Text
+            wkOldCode = txtTownCode.Text
         ElseIf CType(sender, System.Web.UI.WebControls.Button).Equals(btnSelectClearWard) = True Then
-            wkStr = txtWardCode.Text
+            wkOldCode = txtWardCode.Text
         Else
             Exit Sub
         End If
@@ -698,12 +697,12 @@ Partial Public Class inspection
             txtWardCode.Text = String.Empty
         End If
 
-        If wkStr.Length > 0 Then
+        If wkOldCode.Length > 0 Then
             ClearList()
             btnSearch.CssClass = cCssSearchActive
         End If
 
-        mtvInspection.ActiveViewIndex = 0
+        mtvInspection.ActiveViewIndex = enmViewIndex.INSPECTION_MAIN
         Me.Header.Title = GetMainViewTitle()
     End Sub
 
@@ -723,7 +722,6 @@ Partial Public Class inspection
             Exit Sub
         End If
 
-        Dim NewNum As Integer = Integer.MinValue
         Dim SrcNum As Integer = Integer.MinValue
         Dim DateTimeFormatGg As System.Globalization.DateTimeFormatInfo = GetFormatGG()
 
@@ -776,7 +774,7 @@ Partial Public Class inspection
             End If
         End If
 
-        mtvInspection.ActiveViewIndex = 0
+        mtvInspection.ActiveViewIndex = enmViewIndex.INSPECTION_MAIN
         Me.Header.Title = GetMainViewTitle()
 
         If mIsDirectSearchOfWardButton = True And sender.Equals(btnSelectDecisionWard) Then
@@ -829,26 +827,26 @@ Partial Public Class inspection
             whereStr &= "d.[d_pj] = '" & searchCodes(2).Replace("'", "''") & "'"
         End If
 
-        Dim topPage As Integer = GetSessionInt("S_PAGE")
+        Dim shownPageCount As Integer = GetSessionInt("S_PAGE")
         ' A negative page count means the saved state could not be read, so the search is refused
         ' with a message.
-        If topPage < 0 Then
+        If shownPageCount < 0 Then
             hidMessage.Value = "表示済みページ数の情報が取得できません。"
             Exit Sub
         End If
 
         Dim errMessage As String = String.Empty
         Dim wkAlertMsg As String = String.Empty
-        Dim wkFirstCodes() As Integer = {0, 0, 0}
-        Dim sheetRowsCtrlValue() As String = Nothing
-        errMessage = ShowList(whereStr, False, False, topPage, wkFirstCodes, sheetRowsCtrlValue, wkAlertMsg, "", "")
+        Dim wkSampling() As Integer = {0, 0, 0}
+        Dim wkConditionLog() As String = Nothing
+        errMessage = ShowList(whereStr, False, False, shownPageCount, wkSampling, wkConditionLog, wkAlertMsg, "", "")
         If errMessage.Length > 0 Then
             SetDBError(errMessage)
         ElseIf wkAlertMsg.Length > 0 Then
             hidMessage.Value = wkAlertMsg
         Else
             ' The page count goes up only after a search succeeds without an alert.
-            SaveSessionInt("S_PAGE", topPage + 1)
+            SaveSessionInt("S_PAGE", shownPageCount + 1)
 
             With sprList.ActiveSheetView()
                 If .RowCount > .ColumnHeader.RowCount Then
@@ -857,9 +855,9 @@ Partial Public Class inspection
                     ' boxes.
                     Dim fieldValues() As String = .Rows(.ColumnHeader.RowCount).Tag
                     If fieldValues IsNot Nothing Then
-                        txtWardCode.Text = fieldValues(2)
-                        txtBookNum.Text = fieldValues(3)
-                        txtPageNum.Text = fieldValues(4)
+                        txtWardCode.Text = fieldValues(TAG_INDEX_投票区)
+                        txtBookNum.Text = fieldValues(TAG_INDEX_簿冊番号)
+                        txtPageNum.Text = fieldValues(TAG_INDEX_頁番号)
                     End If
                 End If
             End With
@@ -892,8 +890,7 @@ Partial Public Class inspection
     End Sub
 
     Private Function GetMainViewTitle() As String
-        Dim wkTitle As String = "抄本検索 " & mEntryDayStringJP & "登録選挙人名簿"
-        Return wkTitle
+        Return "抄本検索 " & mEntryDayStringJP & "登録選挙人名簿"
 
     End Function
 
@@ -934,7 +931,6 @@ Partial Public Class inspection
 
     Private Function ShowAreaDataCount(ByRef pConnection As SqlClient.SqlConnection) As String
         Dim wkSelectText As String = "SELECT COUNT(*)AS [件数] FROM E_SENDAI d"
-        Dim checkOutputDone As Boolean = False
         wkSelectText &= GetAreaSqlWhere()
 
         wkSelectText &= ";"
